@@ -44,6 +44,7 @@ Public Class StartForm
         Else
             If ProcessIsRunning("MailClient") = True Then
                 Me.Close()
+                Exit Sub
             End If
         End If
         Dim fPath As String = Path.Combine(Application.StartupPath, "data.vnm")
@@ -351,5 +352,15 @@ Public Class StartForm
     ''' </summary>
     Public Function DatabasePath() As String
         Return Path.Combine(Application.StartupPath, "standard.sdf")
+    End Function
+
+    Public Function ConnectionString() As String
+        Dim sb As New StringBuilder
+        With sb
+            .Append("Data Source=")
+            .Append(DatabasePath)
+            .Append("; password=YOUR_DATABASE_PASSWORD; ssce:max database size=4091; ssce:AutoShrink Threshold=60; ssce:Max Buffer Size = 4096")
+        End With
+        Return sb.ToString
     End Function
 End Class

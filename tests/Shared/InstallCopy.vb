@@ -1,0 +1,72 @@
+Imports System.IO
+Imports System.Threading
+
+''' <summary>
+''' Drives a built program as a user starts it: the files it needs are copied from the install
+''' folder into a temporary one, and the program runs there under Mono (MONO_IOMAP=all).
+''' Disposing ends every process started from that folder and deletes it.
+''' </summary>
+Public Class InstallCopy
+    Implements IDisposable
+
+    Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "briravel-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal ParamArray files() As String)
+        Directory.CreateDirectory(Folder)
+        For Each name As String In files
+            File.Copy(Path.Combine(InstallFolder(), name), Path.Combine(Folder, name))
+        Next
+    End Sub
+
+    Public Shared Function InstallFolder() As String
+        Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until File.Exists(Path.Combine(dir.FullName, "Directory.Build.props")) AndAlso Directory.Exists(Path.Combine(dir.FullName, "install"))
+            dir = dir.Parent
+        Loop
+        Return Path.Combine(dir.FullName, "install")
+    End Function
+
+    Public Function FilePath(ByVal name As String) As String
+        Return Path.Combine(Folder, name)
+    End Function
+
+    Public Function Start(ByVal program As String, Optional ByVal arguments As String = "", Optional ByVal pathFirst As String = Nothing) As Process
+        Dim info As New ProcessStartInfo("mono", """" & FilePath(program) & """ " & arguments) With {.WorkingDirectory = Folder, .UseShellExecute = False}
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        If pathFirst IsNot Nothing Then info.EnvironmentVariables("PATH") = pathFirst & ":" & Environment.GetEnvironmentVariable("PATH")
+        Return Process.Start(info)
+    End Function
+
+    ''' <summary>
+    ''' Polls until the condition holds or the time is up; returns the condition's last value.
+    ''' </summary>
+    Public Shared Function WaitUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer) As Boolean
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(seconds)
+        Do Until condition() OrElse DateTime.Now > deadline
+            Thread.Sleep(200)
+        Loop
+        Return condition()
+    End Function
+
+    ''' <summary>
+    ''' The titles of the display's windows, as xwininfo lists them.
+    ''' </summary>
+    Public Shared Function WindowTitles() As String
+        Dim info As New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(info)
+            Dim text As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return text
+        End Using
+    End Function
+
+    Public Shared Function WaitForWindow(ByVal title As String, ByVal seconds As Integer) As Boolean
+        Return WaitUntil(Function() WindowTitles().Contains("""" & title), seconds)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Process.Start("pkill", "-f " & Folder).WaitForExit()
+        Thread.Sleep(300)
+        Directory.Delete(Folder, True)
+    End Sub
+End Class
