@@ -35,6 +35,22 @@ Public Class DranoRiaForm
 
 #End Region
 #Region " Start Icon "
+    ''' <summary>
+    ''' The work starts here, once the designer's StartTimer interval has passed.
+    ''' </summary>
+    Private Sub StartTimer_Tick(ByVal sender As Object, ByVal e As EventArgs)
+        StartTimer.Stop()
+        StartIcon()
+        _CompactThread = New Thread(AddressOf _DBC.CompactDatabase)
+        _CompactThread.Start()
+        CheckDoneTimer.Enabled = True
+    End Sub
+
+    Private Sub StartIcon()
+        _IconAnimator = New IconAnimator
+        _IconAnimator._TrayIcon.ContextMenuStrip = NotifyIconContextMenuStrip
+        AddHandler _IconAnimator._TrayIcon.Click, AddressOf IconClicked
+    End Sub
 #End Region
 
 #Region " End Icon "
@@ -95,6 +111,14 @@ Public Class DranoRiaForm
         If ShutDownWhenComplete Then ContinueAndCloseWindowsRadioButton.Checked = True
         Me.Opacity = 1
 
+    End Sub
+
+    Private Sub CancelToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CancelToolStripMenuItem.Click
+        StopNow()
+    End Sub
+
+    Private Sub ShutDownWindowsWhenCompleteToolStripMenuItem_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ShutDownWindowsWhenCompleteToolStripMenuItem.CheckedChanged
+        _ShutDownWhenComplete = ShutDownWindowsWhenCompleteToolStripMenuItem.Checked
     End Sub
 #End Region
 #Region " Stop Now "

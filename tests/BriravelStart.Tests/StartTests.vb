@@ -9,7 +9,7 @@ Imports Xunit
 Public Class StartTests
     Implements IDisposable
 
-    Private ReadOnly _Install As New InstallCopy("qixitstart.exe", "System.Data.SqlServerCe.dll", "mailclient.exe")
+    Private ReadOnly _Install As New InstallCopy()
 
     Private ReadOnly Property MailClientStarts() As Integer
         Get

@@ -2,8 +2,7 @@ Imports System.IO
 Imports System.Threading
 
 ''' <summary>
-''' Drives a built program as a user starts it: the files it needs are copied from the install
-''' folder into a temporary one, and the program runs there under Mono (MONO_IOMAP=all).
+''' Drives a built program as a user starts it: the install folder is copied into a temporary one, and the program runs there under Mono (MONO_IOMAP=all).
 ''' Disposing ends every process started from that folder and deletes it.
 ''' </summary>
 Public Class InstallCopy
@@ -11,10 +10,10 @@ Public Class InstallCopy
 
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "briravel-" & Guid.NewGuid().ToString("N"))
 
-    Public Sub New(ByVal ParamArray files() As String)
+    Public Sub New()
         Directory.CreateDirectory(Folder)
-        For Each name As String In files
-            File.Copy(Path.Combine(InstallFolder(), name), Path.Combine(Folder, name))
+        For Each name As String In Directory.GetFiles(InstallFolder())
+            File.Copy(name, Path.Combine(Folder, Path.GetFileName(name)))
         Next
     End Sub
 
@@ -31,7 +30,7 @@ Public Class InstallCopy
     End Function
 
     Public Function Start(ByVal program As String, Optional ByVal arguments As String = "", Optional ByVal pathFirst As String = Nothing) As Process
-        Dim info As New ProcessStartInfo("mono", """" & FilePath(program) & """ " & arguments) With {.WorkingDirectory = Folder, .UseShellExecute = False}
+        Dim info As New ProcessStartInfo("mono", """" & FilePath(program) & """ " & arguments) With {.WorkingDirectory = Folder, .UseShellExecute = False, .RedirectStandardOutput = True}
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         If pathFirst IsNot Nothing Then info.EnvironmentVariables("PATH") = pathFirst & ":" & Environment.GetEnvironmentVariable("PATH")
         Return Process.Start(info)
