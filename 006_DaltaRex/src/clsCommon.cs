@@ -97,11 +97,12 @@ namespace DaltaRex
             return text;
         }
         //--------------------------------------------------------------------
-        public static void AddNodeAndText(XmlDocument doc, XmlNode root, string name, string value)
+        public static XmlNode AddNodeAndText(XmlDocument doc, XmlNode root, string name, string value)
         //--------------------------------------------------------------------
         {
             XmlNode element = AddNode(doc, root, name);
             AddTextElement(doc, element, value);
+            return element;
         }
         //--------------------------------------------------------------------
         public static string GetNodeValue(XmlDocument doc, string node)
