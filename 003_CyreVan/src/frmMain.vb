@@ -80,7 +80,8 @@ Public Class frmMain
                 End
             End If
             blnUpdatingFiles = False
-        ElseIf e.Detail.Trim.ToUpper = "DONE" Or e.Detail.Trim.ToUpper = "ERROR" Then
+        End If
+        If e.Detail.Trim.ToUpper = "DONE" Or e.Detail.Trim.ToUpper = "ERROR" Then
             If Not blnUpdatingFiles Then
                 If Not blnAppStarted Then
                     blnAppStarted = True
