@@ -1,0 +1,3 @@
+namespace DevExpress.XtraScheduler.Native {
+	public enum ResourceMappingType { Id, Caption, Color }
+}
