@@ -110,7 +110,6 @@ namespace DevExpress.XtraScheduler.Data {
 		protected MappingInfoBase(DataManager dataManager) {
 			this.dataManager = dataManager;
 		}
-		protected internal DataManager DataManager { get { return dataManager; } }
 		/// <summary>Reports a changed name: the data manager loads again.</summary>
 		protected void RaiseChanged() {
 			if (dataManager != null)
