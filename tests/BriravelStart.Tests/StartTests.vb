@@ -11,13 +11,6 @@ Public Class StartTests
 
     Private ReadOnly _Install As New InstallCopy()
 
-    Private ReadOnly Property MailClientStarts() As Integer
-        Get
-            Dim log As String = _Install.FilePath("mailclient.log")
-            Return If(File.Exists(log), File.ReadAllLines(log).Length, 0)
-        End Get
-    End Property
-
     Private Function RunToEnd(Optional ByVal arguments As String = "") As Boolean
         Using p As Process = _Install.Start("qixitstart.exe", arguments)
             Return p.WaitForExit(30000)
@@ -30,14 +23,14 @@ Public Class StartTests
             Assert.False(p.HasExited)
             p.Kill()
         End Using
-        Assert.Equal(0, MailClientStarts)
+        Assert.Equal(0, _Install.MailClientStarts)
     End Sub
 
     <Fact>
     Public Sub CurrentVersionStartsTheMailClientAndExits()
         File.WriteAllText(_Install.FilePath("data.vnm"), "1")
         Assert.True(RunToEnd())
-        Assert.True(InstallCopy.WaitUntil(Function() MailClientStarts = 1, 20))
+        Assert.True(InstallCopy.WaitUntil(Function() _Install.MailClientStarts = 1, 20))
         Assert.Equal("1", File.ReadAllText(_Install.FilePath("data.vnm")))
     End Sub
 
@@ -61,24 +54,24 @@ Public Class StartTests
     Public Sub RestoreWaitsForTheRunningMailClient()
         File.WriteAllText(_Install.FilePath("data.vnm"), "1")
         Using client As Process = _Install.Start("mailclient.exe")
-            Assert.True(InstallCopy.WaitUntil(Function() MailClientStarts = 1, 20))
+            Assert.True(InstallCopy.WaitUntil(Function() _Install.MailClientStarts = 1, 20))
             Using p As Process = _Install.Start("qixitstart.exe", "restore")
                 Assert.False(p.WaitForExit(3000))
                 client.Kill()
                 Assert.True(p.WaitForExit(30000))
             End Using
         End Using
-        Assert.True(InstallCopy.WaitUntil(Function() MailClientStarts = 2, 20))
+        Assert.True(InstallCopy.WaitUntil(Function() _Install.MailClientStarts = 2, 20))
     End Sub
 
     <Fact>
     Public Sub WithoutRestoreARunningMailClientIsNotStartedTwice()
         File.WriteAllText(_Install.FilePath("data.vnm"), "1")
         Using client As Process = _Install.Start("mailclient.exe")
-            Assert.True(InstallCopy.WaitUntil(Function() MailClientStarts = 1, 20))
+            Assert.True(InstallCopy.WaitUntil(Function() _Install.MailClientStarts = 1, 20))
             Assert.True(RunToEnd())
             Threading.Thread.Sleep(3000)
-            Assert.Equal(1, MailClientStarts)
+            Assert.Equal(1, _Install.MailClientStarts)
         End Using
     End Sub
 

@@ -35,16 +35,9 @@ Public Class CyreVanTests
         Return p
     End Function
 
-    Private ReadOnly Property MailClientStarts() As Integer
-        Get
-            Dim log As String = _Install.FilePath("mailclient.log")
-            Return If(File.Exists(log), File.ReadAllLines(log).Length, 0)
-        End Get
-    End Property
-
     Private Sub RunCyreVanUntilTheApplicationStarts(ByVal starts As Integer)
         _Background.Add(_Install.Start("CyreVan.exe"))
-        Assert.True(InstallCopy.WaitUntil(Function() MailClientStarts = starts, 60))
+        Assert.True(InstallCopy.WaitUntil(Function() _Install.MailClientStarts = starts, 60))
         Assert.True(InstallCopy.WaitForWindow("Starting Application", 10))
     End Sub
 
@@ -61,10 +54,10 @@ Public Class CyreVanTests
         _Background.Add(_Install.Start("CyreVan.exe"))
         Assert.True(InstallCopy.WaitForWindow("BriraVel Message", 60))
         Assert.Matches("""Requesting: [^""]+""", InstallCopy.WindowTitles())
-        Assert.Equal(0, MailClientStarts)
+        Assert.Equal(0, _Install.MailClientStarts)
         Process.Start("xdotool", "search --name ""BriraVel Message"" windowactivate --sync key Return").WaitForExit()
 
-        Assert.True(InstallCopy.WaitUntil(Function() MailClientStarts = 1, 60))
+        Assert.True(InstallCopy.WaitUntil(Function() _Install.MailClientStarts = 1, 60))
         Assert.True(File.Exists(_Install.FilePath("update.ran")))
         Assert.Equal("new readme", File.ReadAllText(_Install.FilePath("readme.txt")))
         Assert.Equal({"Update.cfg"}, Directory.GetFiles(_Install.FilePath("softwareupdate")).Select(AddressOf Path.GetFileName))
@@ -98,7 +91,7 @@ Public Class CyreVanTests
             Process.Start("xdotool", "search --name ""^CyreVan$"" windowactivate --sync key Return").WaitForExit()
             Assert.True(p.WaitForExit(20000))
         End Using
-        Assert.Equal(0, MailClientStarts)
+        Assert.Equal(0, _Install.MailClientStarts)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -29,6 +29,16 @@ Public Class InstallCopy
         Return Path.Combine(Folder, name)
     End Function
 
+    ''' <summary>
+    ''' How often the mail client stand-in started from this folder (the lines of its mailclient.log).
+    ''' </summary>
+    Public ReadOnly Property MailClientStarts() As Integer
+        Get
+            Dim log As String = FilePath("mailclient.log")
+            Return If(File.Exists(log), File.ReadAllLines(log).Length, 0)
+        End Get
+    End Property
+
     Public Function Start(ByVal program As String, Optional ByVal arguments As String = "", Optional ByVal pathFirst As String = Nothing) As Process
         Dim info As New ProcessStartInfo("mono", """" & FilePath(program) & """ " & arguments) With {.WorkingDirectory = Folder, .UseShellExecute = False, .RedirectStandardOutput = True}
         info.EnvironmentVariables("MONO_IOMAP") = "all"
