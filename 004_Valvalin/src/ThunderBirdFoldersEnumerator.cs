@@ -51,7 +51,7 @@ namespace Valvalin
                     {
                         // Recurses with a path built as path//child//grandchild. That call adds
                         // the grandchild's own files and then walks below it.
-                        EnumFolders(path + "//" + subDir.Parent + "//" + subDir.Name);
+                        EnumFolders(path + "//" + subDir.Parent.Name + "//" + subDir.Name);
                     }
                 }
             }

@@ -80,6 +80,7 @@ namespace Valvalin.Common
                     s = ReadHeader(s, sr);
                     header.Date = emailDate;	//detected date from the From_ line
 					BuildHeader(message, header, writer);
+					writer.Clear();
                 }
                 else
                 {
@@ -219,7 +220,7 @@ namespace Valvalin.Common
         protected virtual void SetHeaderInfo(MimeHeader header)
         {
             System.Globalization.DateTimeFormatInfo format = new System.Globalization.DateTimeFormatInfo();
-            format.FullDateTimePattern = "ddd MMM dd hh:mm:ss yyyy";
+            format.FullDateTimePattern = "ddd MMM dd HH:mm:ss yyyy";
 
             System.Globalization.CultureInfo provider = new System.Globalization.CultureInfo("en-US");
             provider.DateTimeFormat = format;

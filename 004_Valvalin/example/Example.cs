@@ -1,0 +1,60 @@
+// Reads a mail client's data through Valvalin, as a migration tool does: its folders with each
+// message's From, To, Subject and Date, its contacts, distribution lists and accounts.
+// Usage: Example.exe [client], where client is ThunderBird (the default).
+using System;
+using Valvalin;
+
+static class Example
+{
+    static void Main(string[] args)
+    {
+        string name = args.Length > 0 ? args[0] : "ThunderBird";
+        IClient client;
+        switch (name)
+        {
+            case "ThunderBird": client = new ThunderBirdClientBuilder(); break;
+            default: Console.WriteLine("Unknown client: " + name); return;
+        }
+
+        Console.WriteLine("Client: " + client.ClientName);
+        PrintFolders(client.Folders, "");
+        foreach (IContact contact in client.Contacts)
+            Console.WriteLine("Contact: {0} {1} <{2}>, home {3}, {4} {5}, phone {6}; work {7}, {8}, phone {9}",
+                contact.FirstName, contact.LastName, contact.Email1Address, contact.HomeStreet, contact.HomePostalCode,
+                contact.HomeCity, contact.HomePhone, contact.Company, contact.BusinessCity, contact.BusinessPhone);
+        if (client.DistributionLists != null)
+            foreach (IDistList list in client.DistributionLists)
+                Console.WriteLine("List: {0} ({1}): {2}", list.ListName, list.ListNickName, string.Join(", ", ToArray(list.ListItems)));
+        foreach (IAccount account in client.Accounts)
+            Console.WriteLine("Account: {0} <{1}>, incoming {2}:{3} as {4}, SMTP {5}:{6}{7}",
+                account.DisplayAs, account.POP3EmailAddress, account.POP3Server, account.POP3Port, account.POP3UserName,
+                account.SMTPServer, account.SMTPPort, account.IsDefaultAccount ? ", default" : "");
+    }
+
+    static void PrintFolders(IFolders folders, string indent)
+    {
+        foreach (IFolder folder in folders)
+        {
+            Console.WriteLine("{0}Folder: {1}", indent, folder.Name);
+            foreach (IMessage message in folder.Messages)
+            {
+                Console.WriteLine("{0}  Message{1}", indent, message.MarkedRead ? "" : " (unread)");
+                foreach (string line in message.Mime.Split('\n'))
+                {
+                    if (line.Trim().Length == 0)
+                        break;
+                    if (line.StartsWith("From:") || line.StartsWith("To:") || line.StartsWith("Subject:") || line.StartsWith("Date:"))
+                        Console.WriteLine("{0}    {1}", indent, line.Trim());
+                }
+            }
+            PrintFolders(folder.Folders, indent + "  ");
+        }
+    }
+
+    static string[] ToArray(System.Collections.Specialized.StringCollection items)
+    {
+        string[] array = new string[items.Count];
+        items.CopyTo(array, 0);
+        return array;
+    }
+}
