@@ -1,8 +1,10 @@
 // Reads a mail client's data through Valvalin, as a migration tool does: its folders with each
 // message's From, To, Subject and Date, its contacts, distribution lists and accounts.
-// Usage: Example.exe [client], where client is ThunderBird (the default).
+// Usage: Example.exe [client], where client is ThunderBird (the default), Eudora or Poco.
 using System;
 using Valvalin;
+using Valvalin.Eudora;
+using Valvalin.Poco;
 
 static class Example
 {
@@ -13,6 +15,8 @@ static class Example
         switch (name)
         {
             case "ThunderBird": client = new ThunderBirdClientBuilder(); break;
+            case "Eudora": client = new EudoraClientBuilder(); break;
+            case "Poco": client = new PocoClientBuilder(); break;
             default: Console.WriteLine("Unknown client: " + name); return;
         }
 
@@ -41,9 +45,9 @@ static class Example
                 Console.WriteLine("{0}  Message{1}", indent, message.MarkedRead ? "" : " (unread)");
                 foreach (string line in message.Mime.Split('\n'))
                 {
-                    if (line.Trim().Length == 0)
-                        break;
-                    if (line.StartsWith("From:") || line.StartsWith("To:") || line.StartsWith("Subject:") || line.StartsWith("Date:"))
+                    if (line.Contains("filename="))
+                        Console.WriteLine("{0}    Attachment: {1}", indent, line.Trim());
+                    else if (line.StartsWith("From:") || line.StartsWith("To:") || line.StartsWith("Subject:") || line.StartsWith("Date:"))
                         Console.WriteLine("{0}    {1}", indent, line.Trim());
                 }
             }

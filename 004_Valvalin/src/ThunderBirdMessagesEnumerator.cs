@@ -1,35 +1,12 @@
-using System.Collections;
+using Valvalin.Common;
 
 namespace Valvalin
 {
-    public class ThunderBirdMessagesEnumerator : IMessagesEnumerator
+    public class ThunderBirdMessagesEnumerator : CollectionEnumerator, IMessagesEnumerator
     {
-        private int index = -1;
-        private ArrayList messageCollection = new ArrayList();
-
-        public void SetCollection(ArrayList collection)
-        {
-            messageCollection = collection;
-        }
-
         public IMessage Current
         {
-            get { return (IMessage)messageCollection[index]; }
-        }
-
-        public bool MoveNext()
-        {
-            if (index < messageCollection.Count - 1)
-            {
-                ++index;
-                return true;
-            }
-            return false;
-        }
-
-        public void Reset()
-        {
-            index = -1;
+            get { return (IMessage)CurrentItem; }
         }
     }
 }

@@ -72,7 +72,7 @@ namespace Chilkat
         /// <summary>Adds an inline file and returns its content id, as "cid:" links name it.</summary>
         public string AddRelatedFile(string path)
         {
-            MimeEntity related = body.LinkedResources.Add(path);
+            MimeEntity related = body.LinkedResources.Add(FileName(path), File.ReadAllBytes(path));
             related.ContentId = MimeUtils.GenerateMessageId();
             bodyChanged = true;
             return related.ContentId;
@@ -80,8 +80,14 @@ namespace Chilkat
 
         public void AddFileAttachment(string path)
         {
-            body.Attachments.Add(path);
+            body.Attachments.Add(FileName(path), File.ReadAllBytes(path));
             bodyChanged = true;
+        }
+
+        /// <summary>The file's name, also from a path written with backslashes.</summary>
+        private static string FileName(string path)
+        {
+            return Path.GetFileName(path.Replace('\\', '/'));
         }
 
         public string GetMime()

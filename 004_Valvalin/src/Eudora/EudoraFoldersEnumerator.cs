@@ -71,14 +71,13 @@ namespace Valvalin.Eudora
 
         public bool MoveNext()
         {
-            // On the first call, index 0 is selected and foldersIndex jumps to the last index. The
-            // later folder branch then finds no more folders.
+            // On the first call, index 0 is selected; the later folder branch walks the others.
             if (beforeFirst)
             {
                 beforeFirst = false;
                 if (eFolders.FolderItems.Count > 0)
                 {
-                    foldersIndex = eFolders.FolderItems.Count - 1;
+                    foldersIndex = 0;
                     efolder = eFolders.FolderItems[0];
 
                     // When the first folder is also the last one, the walk switches straight to
@@ -97,8 +96,12 @@ namespace Valvalin.Eudora
                 }
                 else
                 {
+                    // With no folders the walk starts at the first mailbox, if there is one.
                     folderEnd = true;
-                    return false;
+                    if (eFolders.MailBoxItems.Count == 0)
+                        return false;
+                    info = eFolders.MailBoxItems[0];
+                    infoProcessed = true;
                 }
             }
             else
@@ -108,11 +111,6 @@ namespace Valvalin.Eudora
                     efolder = null;
                     if (info.name != null)
                     {
-                        // Stops when the current mailbox is the last in the list, checked before
-                        // it is returned a second time.
-                        if ((eFolders.MailBoxItems.IndexOf(info) + 1) > eFolders.MailBoxItems.Count - 1)
-                            return false;
-
                         // The first call in mailbox mode returns the mailbox that was already
                         // preloaded, without advancing.
                         if (!infoProcessed)
@@ -120,6 +118,10 @@ namespace Valvalin.Eudora
                             infoProcessed = true;
                             return true;
                         }
+
+                        // Stops when the current mailbox is the last in the list.
+                        if ((eFolders.MailBoxItems.IndexOf(info) + 1) > eFolders.MailBoxItems.Count - 1)
+                            return false;
 
                         info = eFolders.MailBoxItems[eFolders.MailBoxItems.IndexOf(info) + 1];
                         infoProcessed = true;
@@ -133,10 +135,11 @@ namespace Valvalin.Eudora
                     ++foldersIndex;
                     efolder = eFolders.FolderItems[foldersIndex];
 
-                    // Reaching the last folder preloads the first mailbox, ready for the switch to
-                    // mailbox mode.
+                    // Reaching the last folder preloads the first mailbox and switches to mailbox
+                    // mode.
                     if (foldersIndex == eFolders.FolderItems.Count - 1)
                     {
+                        folderEnd = true;
                         if (eFolders.MailBoxItems.Count > 0)
                         {
                             info = eFolders.MailBoxItems[0];

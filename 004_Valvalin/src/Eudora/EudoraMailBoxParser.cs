@@ -32,7 +32,9 @@ namespace Valvalin.Eudora
             // message.
             try
             {
-                DateTime dtEmail = DateTime.Parse(header.Date);
+                DateTime dtEmail;
+                if (!DateTime.TryParseExact(header.Date, "ddd MMM dd HH:mm:ss yyyy", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out dtEmail))
+                    dtEmail = DateTime.Parse(header.Date);
                 myMail.EmailDate = dtEmail;
             }
             catch (FormatException)

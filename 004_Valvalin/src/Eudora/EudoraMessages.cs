@@ -9,11 +9,7 @@ namespace Valvalin.Eudora
     {
         EudoraMessage currentMessage;
         ArrayList messageCollection = new ArrayList();
-        /// <summary>
-        /// A single parser is kept for the object's lifetime and is reused by every ProcessMBox
-        /// call.
-        /// </summary>
-        EudoraMailBoxParser parser = new EudoraMailBoxParser("");
+        EudoraMailBoxParser parser;
 
         #region IMessages Members
 
@@ -26,8 +22,9 @@ namespace Valvalin.Eudora
 
         public void ProcessMBox(string path,string embedPath)
         {
-            // The derived embedded-files path is not used further in this method.
+            // Inline images are looked up in the Embedded folder.
             embedPath = embedPath + "\\Embedded";
+            parser = new EudoraMailBoxParser(embedPath);
             parser.ProcessMailBox(path);
 
             // Each parsed email is copied into an EudoraMessage through its full MIME text and

@@ -46,9 +46,8 @@ namespace Valvalin.Poco
                     else
                     {
                         found = true;
-                        // The first separator is added without a trailing newline, so it runs into
-                        // the next line. Later separators get a "\n".
                         buffer.Append(line);
+                        buffer.Append("\n");
                     }
                 }
                 else

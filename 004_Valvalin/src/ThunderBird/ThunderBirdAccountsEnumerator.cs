@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Text.RegularExpressions;
+using Valvalin.Common;
 
 namespace Valvalin.ThunderBird
 {
@@ -12,9 +13,8 @@ namespace Valvalin.ThunderBird
     /// identity's SMTP server (mail.smtpserver.*). Accounts whose server type is "none" (Local
     /// Folders) are not valid and are left out.
     /// </summary>
-    public class ThunderBirdAccountsEnumerator : IAccountsEnumerator
+    public class ThunderBirdAccountsEnumerator : CollectionEnumerator, IAccountsEnumerator
     {
-        private int index = -1;
         private ArrayList accounts = new ArrayList();
         private Dictionary<string, string> prefs = new Dictionary<string, string>();
 
@@ -31,6 +31,7 @@ namespace Valvalin.ThunderBird
                 if (info.isValid)
                     accounts.Add(info);
             }
+            SetCollection(accounts);
         }
 
         private ThunderBirdAccountInfo ReadAccount(string name)
@@ -105,24 +106,9 @@ namespace Valvalin.ThunderBird
             get
             {
                 ThunderBirdAccount account = new ThunderBirdAccount();
-                account.SetAccountInfo((ThunderBirdAccountInfo)accounts[index]);
+                account.SetAccountInfo((ThunderBirdAccountInfo)CurrentItem);
                 return account;
             }
-        }
-
-        public bool MoveNext()
-        {
-            if (index < accounts.Count - 1)
-            {
-                ++index;
-                return true;
-            }
-            return false;
-        }
-
-        public void Reset()
-        {
-            index = -1;
         }
     }
 }
