@@ -1,9 +1,11 @@
 // Reads a mail client's data through Valvalin, as a migration tool does: its folders with each
 // message's From, To, Subject and Date, its contacts, distribution lists and accounts.
-// Usage: Example.exe [client], where client is ThunderBird (the default), Eudora or Poco.
+// Usage: Example.exe [client], where client is ThunderBird (the default), Eudora, Poco or
+// OutlookExpress.
 using System;
 using Valvalin;
 using Valvalin.Eudora;
+using Valvalin.OutLookExpress;
 using Valvalin.Poco;
 
 static class Example
@@ -17,6 +19,7 @@ static class Example
             case "ThunderBird": client = new ThunderBirdClientBuilder(); break;
             case "Eudora": client = new EudoraClientBuilder(); break;
             case "Poco": client = new PocoClientBuilder(); break;
+            case "OutlookExpress": client = new OutLookExpressBuilder(); break;
             default: Console.WriteLine("Unknown client: " + name); return;
         }
 

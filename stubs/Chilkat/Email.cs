@@ -45,6 +45,11 @@ namespace Chilkat
                     return mailbox.Address;
                 return string.Empty;
             }
+            set
+            {
+                message.From.Clear();
+                Add(message.From, string.Empty, value);
+            }
         }
 
         public string Subject
@@ -59,8 +64,13 @@ namespace Chilkat
 
         private static void Add(InternetAddressList list, string name, string address)
         {
-            if (!string.IsNullOrWhiteSpace(address))
-                list.Add(new MailboxAddress(name ?? string.Empty, address.Trim()));
+            // The address may also be written with its name, as "Name <address>".
+            MailboxAddress mailbox;
+            if (string.IsNullOrWhiteSpace(address) || !MailboxAddress.TryParse(address.Trim(), out mailbox))
+                return;
+            if (!string.IsNullOrEmpty(name))
+                mailbox.Name = name;
+            list.Add(mailbox);
         }
 
         public void SetHtmlBody(string html)

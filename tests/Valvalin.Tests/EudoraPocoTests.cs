@@ -33,7 +33,7 @@ namespace Valvalin.Tests
             Directory.Delete(folder, true);
         }
 
-        protected static List<IFolder> Folders(IFolders folders)
+        internal static List<IFolder> Folders(IFolders folders)
         {
             var list = new List<IFolder>();
             foreach (IFolder folder in folders)

@@ -587,7 +587,7 @@ namespace Valvalin.OutLookExpress
         {
             get
             {
-               return info.MiddleName;
+               return info.SecondName;
             }
         }
 

@@ -27,11 +27,6 @@ namespace Valvalin.OutLookExpress
                 if (f.Name() != "Local Folders")
                     folderListener.OnFolder(f);
 
-                if (f.GetSubFolderCount() > 0)
-                {
-                     f = mgr.GetNextFolder();
-                }
-
                     f= mgr.GetNextFolder();
             }
         }
@@ -53,7 +48,7 @@ namespace Valvalin.OutLookExpress
 
             if (folder.GetSubFolderCount() > 0)
             {
-                for (f = folder.GetNextChild(); f != null; f = folder.GetNextChild())
+                for (f = folder.GetFirstChild(); f != null; f = folder.GetNextChild())
                 {
                     folderListener.OnFolder(f);
                 }
@@ -187,7 +182,7 @@ namespace Valvalin.OutLookExpress
                 info.EmailDisplayName = contact.DisplayName;
                 info.FirstName = contact.FirstName;
                 info.LastName = contact.LastName;
-                info.MiddleName = contact.MiddleName;
+                info.SecondName = contact.MiddleName;
                 info.HomeCity = contact.HomeAddressCity;
                 info.HomeCountry = contact.HomeAddressCountry;
                 info.HomeFax = contact.HomeFaxNumber;

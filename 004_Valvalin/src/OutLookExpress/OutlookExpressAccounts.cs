@@ -40,7 +40,7 @@ namespace Valvalin.OutLookExpress
                 // Keys are matched exactly and are case-sensitive. Unknown keys are ignored.
                 if (entry.Key.ToString() == "Leave Mail on Server")
                     acctInfo.POP3LeaveOnServer = 
-                        Convert.ToBoolean(entry.Value.ToString());
+                        Convert.ToBoolean(entry.Value);
                 else if (entry.Key.ToString() == "POP3 Server")
                 {
                     acctInfo.POP3Server =
