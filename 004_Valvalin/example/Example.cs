@@ -1,10 +1,12 @@
 // Reads a mail client's data through Valvalin, as a migration tool does: its folders with each
 // message's From, To, Subject and Date, its contacts, distribution lists and accounts.
-// Usage: Example.exe [client], where client is ThunderBird (the default), Eudora, Poco or
-// OutlookExpress.
+// Usage: Example.exe [client], where client is ThunderBird (the default), Eudora, Poco,
+// OutlookExpress or Outlook; or Example.exe Builder [client ...]: the installed clients, then the
+// named ones processed through Builder.
 using System;
 using Valvalin;
 using Valvalin.Eudora;
+using Valvalin.OutLook;
 using Valvalin.OutLookExpress;
 using Valvalin.Poco;
 
@@ -13,6 +15,18 @@ static class Example
     static void Main(string[] args)
     {
         string name = args.Length > 0 ? args[0] : "ThunderBird";
+        if (name == "Builder")
+        {
+            Builder builder = new Builder();
+            Console.WriteLine("Available: " + string.Join(", ", ToArray(builder.AvailableClients())));
+            System.Collections.Specialized.StringCollection selected = new System.Collections.Specialized.StringCollection();
+            for (int i = 1; i < args.Length; i++)
+                selected.Add(args[i]);
+            builder.ProcessSelectedClients(selected);
+            foreach (IClient processed in builder.ProcessedClients)
+                Print(processed);
+            return;
+        }
         IClient client;
         switch (name)
         {
@@ -20,9 +34,14 @@ static class Example
             case "Eudora": client = new EudoraClientBuilder(); break;
             case "Poco": client = new PocoClientBuilder(); break;
             case "OutlookExpress": client = new OutLookExpressBuilder(); break;
+            case "Outlook": client = new OutLookClientBuilder(); break;
             default: Console.WriteLine("Unknown client: " + name); return;
         }
+        Print(client);
+    }
 
+    static void Print(IClient client)
+    {
         Console.WriteLine("Client: " + client.ClientName);
         PrintFolders(client.Folders, "");
         foreach (IContact contact in client.Contacts)
@@ -42,7 +61,7 @@ static class Example
     {
         foreach (IFolder folder in folders)
         {
-            Console.WriteLine("{0}Folder: {1}", indent, folder.Name);
+            Console.WriteLine("{0}Folder: {1} ({2} items)", indent, folder.Name, folder.ItemCount);
             foreach (IMessage message in folder.Messages)
             {
                 Console.WriteLine("{0}  Message{1}", indent, message.MarkedRead ? "" : " (unread)");
@@ -50,7 +69,7 @@ static class Example
                 {
                     if (line.Contains("filename="))
                         Console.WriteLine("{0}    Attachment: {1}", indent, line.Trim());
-                    else if (line.StartsWith("From:") || line.StartsWith("To:") || line.StartsWith("Subject:") || line.StartsWith("Date:"))
+                    else if (line.StartsWith("From:") || line.StartsWith("To:") || line.StartsWith("Cc:") || line.StartsWith("Subject:") || line.StartsWith("Date:"))
                         Console.WriteLine("{0}    {1}", indent, line.Trim());
                 }
             }
