@@ -23,9 +23,8 @@ Public Module Globals
                         If String.Equals(Path.GetFileNameWithoutExtension(arg), name, StringComparison.OrdinalIgnoreCase) Then Return True
                     Next
                 End If
-            Catch ex As InvalidOperationException
+            Catch ex As Exception
                 ' The process ended while it was looked at.
-            Catch ex As IOException
             End Try
         Next
         Return False
