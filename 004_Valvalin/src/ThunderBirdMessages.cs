@@ -46,7 +46,7 @@ namespace Valvalin
 
         public IMessagesEnumerator GetEnumerator()
         {
-            ThunderBirdMessagesEnumerator enumerator = new ThunderBirdMessagesEnumerator();
+            Eudora.EudoraMessagesEnumerator enumerator = new Eudora.EudoraMessagesEnumerator();
             enumerator.SetCollection(messageCollection);
             return enumerator;
         }

@@ -3,17 +3,9 @@ using System;
 namespace Valvalin.Common
 {
     /// <summary>
-    /// What was imported: a folder or a message, named.
+    /// The argument of the folders' import events; no member of it is read.
     /// </summary>
     public class ImportEventArgs : EventArgs
     {
-        private string name;
-
-        public ImportEventArgs(string name)
-        {
-            this.name = name;
-        }
-
-        public string Name { get { return name; } }
     }
 }

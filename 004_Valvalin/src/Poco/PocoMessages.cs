@@ -24,17 +24,9 @@ namespace Valvalin.Poco
 
         public IMessagesEnumerator GetEnumerator()
         {
-            PocoMessagesEnumerator enumerator = new PocoMessagesEnumerator();
+            Eudora.EudoraMessagesEnumerator enumerator = new Eudora.EudoraMessagesEnumerator();
             enumerator.SetCollection(messageCollection);
             return enumerator;
-        }
-    }
-
-    public class PocoMessagesEnumerator : CollectionEnumerator, IMessagesEnumerator
-    {
-        public IMessage Current
-        {
-            get { return (IMessage)CurrentItem; }
         }
     }
 }

@@ -1,5 +1,7 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
+using Valvalin.Common;
 
 namespace Valvalin
 {
@@ -19,28 +21,16 @@ namespace Valvalin
             if (!File.Exists(iniPath))
                 return;
 
-            string path = null;
-            bool isRelative = true, isDefault = false;
-            foreach (string line in File.ReadAllLines(iniPath))
+            foreach (KeyValuePair<string, Dictionary<string, string>> section in IniFile.ReadSections(iniPath))
             {
-                string entry = line.Trim();
-                if (entry.StartsWith("["))
-                {
-                    if (path != null && (isDefault || profilePath == null))
-                        profilePath = isRelative ? Path.Combine(thunderBirdPath, path) : path;
-                    path = null;
-                    isRelative = true;
-                    isDefault = false;
-                }
-                else if (entry.StartsWith("Path="))
-                    path = entry.Substring(5);
-                else if (entry == "IsRelative=0")
-                    isRelative = false;
-                else if (entry == "Default=1")
-                    isDefault = true;
+                string path, isRelative, isDefault;
+                if (!section.Value.TryGetValue("Path", out path))
+                    continue;
+                if (!section.Value.TryGetValue("IsRelative", out isRelative) || isRelative != "0")
+                    path = Path.Combine(thunderBirdPath, path);
+                if (profilePath == null || (section.Value.TryGetValue("Default", out isDefault) && isDefault == "1"))
+                    profilePath = path;
             }
-            if (path != null && (isDefault || profilePath == null))
-                profilePath = isRelative ? Path.Combine(thunderBirdPath, path) : path;
         }
 
         /// <summary>The profile folder, which holds prefs.js.</summary>
