@@ -35,6 +35,8 @@ namespace DevExpress.XtraScheduler.Data {
 		public object DataSource {
 			get { return dataSource; }
 			set {
+				if (dataSource != null)
+					items.Clear();
 				dataSource = value;
 				Reload();
 			}

@@ -79,7 +79,12 @@ namespace DevExpress.XtraScheduler {
 			foreach (Appointment apt in items)
 				Add(apt);
 		}
-		public void Remove(Appointment apt) { List.Remove(apt); }
+		/// <summary>Removes the appointment; a pattern's exceptions go with it.</summary>
+		public void Remove(Appointment apt) {
+			foreach (Appointment exception in GetExceptions(apt))
+				List.Remove(exception);
+			List.Remove(apt);
+		}
 		public bool Contains(Appointment apt) { return List.Contains(apt); }
 		public bool IsNewAppointment(Appointment apt) { return !Contains(apt); }
 		/// <summary>
@@ -149,11 +154,14 @@ namespace DevExpress.XtraScheduler {
 			if (apt.RecurrencePattern != null)
 				Remove(apt);
 		}
-		/// <summary>The other appointments that overlap the interval.</summary>
+		/// <summary>
+		/// The other appointments that overlap the interval: not the appointment itself, an
+		/// occurrence of the same pattern and index, or a pattern's own occurrences.
+		/// </summary>
 		public AppointmentBaseCollection GetConflicts(Appointment appointment, TimeInterval interval) {
 			AppointmentBaseCollection result = new AppointmentBaseCollection();
 			foreach (Appointment apt in GetAppointments(interval.Start, interval.End))
-				if (apt != appointment)
+				if (apt != appointment && apt.RecurrencePattern != appointment && !(apt.RecurrencePattern != null && apt.RecurrencePattern == appointment.RecurrencePattern && apt.RecurrenceIndex == appointment.RecurrenceIndex))
 					result.Add(apt);
 			return result;
 		}

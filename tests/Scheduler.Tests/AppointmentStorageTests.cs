@@ -84,7 +84,11 @@ namespace Scheduler.Tests
         {
             Appointment pattern = Pattern();
             Assert.Equal(new[] { 9, 9, 9 }, storage.Appointments.Items.GetAppointments(monday, monday.AddDays(7)).Cast<Appointment>().Select(a => a.Start.Hour));
-            Assert.Equal(monday.AddDays(4).AddHours(9), storage.Appointments.GetOccurrence(pattern, 2).Start);
+            Appointment third = storage.Appointments.GetOccurrence(pattern, 2);
+            var thirdSlot = new TimeInterval(third.Start, third.End);
+            Assert.Equal(monday.AddDays(4).AddHours(9), third.Start);
+            Assert.Empty(storage.Appointments.GetConflicts(third, thirdSlot));
+            Assert.Empty(storage.Appointments.GetConflicts(pattern, new TimeInterval(pattern.Start, pattern.End)));
             Assert.Null(storage.Appointments.GetOccurrence(pattern, 3));
 
             Appointment changed = storage.Appointments.CreateException(pattern, AppointmentType.ChangedOccurrence, 0);
@@ -100,6 +104,13 @@ namespace Scheduler.Tests
             var meeting = new Appointment(AppointmentType.Normal, monday.AddHours(11), monday.AddHours(13));
             storage.Appointments.Add(meeting);
             Assert.Equal(new[] { changed }, storage.Appointments.GetConflicts(meeting, new TimeInterval(monday.AddHours(11), monday.AddHours(13))).Cast<Appointment>());
+            var late = new Appointment(AppointmentType.Normal, third.Start, third.End);
+            storage.Appointments.Add(late);
+            Assert.Equal(new[] { late }, storage.Appointments.GetConflicts(third, thirdSlot).Cast<Appointment>());
+
+            storage.Appointments.CreateException(pattern, AppointmentType.DeletedOccurrence, 1);
+            storage.Appointments.Remove(pattern);
+            Assert.Equal(new[] { meeting, late }, storage.Appointments.Items.Cast<Appointment>());
         }
 
         [Fact]

@@ -50,8 +50,13 @@ namespace Scheduler.Tests
         [Fact]
         public void WithNoNameConfiguredTheDefaultColumnsAreUsed()
         {
-            var manager = new ResourceDataManager { DataSource = ResourceTable("Id", "Caption", "Color") };
+            DataTable table = ResourceTable("Id", "Caption", "Color");
+            var manager = new ResourceDataManager { DataSource = table };
             Assert.Equal("Ben", Resources(manager)[1].Caption);
+            manager.DataSource = null;
+            Assert.Empty(manager.Items);
+            manager.DataSource = table;
+            Assert.Equal(2, manager.Items.Count);
         }
 
         [Fact]
