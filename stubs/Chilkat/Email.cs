@@ -31,9 +31,9 @@ namespace Chilkat
             get { return message.From.ToString(); }
             set
             {
+                // A text with no address (an unsent draft's " <>") leaves the message without a From.
                 message.From.Clear();
-                if (!string.IsNullOrWhiteSpace(value))
-                    message.From.Add(InternetAddress.Parse(value.Trim()));
+                Add(message.From, string.Empty, value);
             }
         }
 
@@ -64,13 +64,17 @@ namespace Chilkat
 
         private static void Add(InternetAddressList list, string name, string address)
         {
-            // The address may also be written with its name, as "Name <address>".
-            MailboxAddress mailbox;
-            if (string.IsNullOrWhiteSpace(address) || !MailboxAddress.TryParse(address.Trim(), out mailbox))
+            // The text may also write an address with its name, as "Name <address>", and may hold
+            // a comma-separated list of addresses: each is added.
+            InternetAddressList parsed;
+            if (string.IsNullOrWhiteSpace(address) || !InternetAddressList.TryParse(address.Trim(), out parsed))
                 return;
-            if (!string.IsNullOrEmpty(name))
-                mailbox.Name = name;
-            list.Add(mailbox);
+            foreach (MailboxAddress mailbox in parsed.Mailboxes)
+            {
+                if (!string.IsNullOrEmpty(name))
+                    mailbox.Name = name;
+                list.Add(mailbox);
+            }
         }
 
         public void SetHtmlBody(string html)

@@ -2,8 +2,8 @@
 // that this project's code calls, over a plain address-book file named by the environment
 // variable NKTWAB_FILE. Each "[folder name]" line starts a contact in that folder, and its
 // "Property=value" lines (FirstName=, Email1Address=, HomeTelephoneNumber=, ...) fill it. The
-// root folder's folders are the folder names in their first order; collections count from 1, and
-// an index past the end gives null.
+// root folder's folders are the folder names in their first order (with no contacts, one empty
+// contacts folder); collections count from 1, and an index past the end gives null.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -22,6 +22,7 @@ namespace NKTWABLib
             get
             {
                 Folder root = new Folder();
+                root.Folders.Add(new Folder());     // the contacts folder, always there; the file's first folder name names it
                 string file = Environment.GetEnvironmentVariable("NKTWAB_FILE");
                 if (string.IsNullOrEmpty(file) || !File.Exists(file))
                     return root;
@@ -32,7 +33,7 @@ namespace NKTWABLib
                     if (entry.StartsWith("[") && entry.EndsWith("]"))
                     {
                         string name = entry.Substring(1, entry.Length - 2);
-                        Folder folder = root.Folders.Find(name);
+                        Folder folder = root.Folders.Find(name) ?? root.Folders.Find(null);
                         if (folder == null)
                             root.Folders.Add(folder = new Folder());
                         folder.Name = name;

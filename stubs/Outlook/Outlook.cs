@@ -2,9 +2,9 @@
 // "Outlook.Application", with only the members that this project's code calls, over a folder
 // tree on disk. The folder named by the environment variable OUTLOOK_ROOT is the MAPI namespace:
 // each directory in it is a store, each directory below a folder, each file an item. An item file
-// holds "Name: value" lines (Class: Mail, Contact or DistList; To:, CC:, BCC: and Member: lines
-// may repeat, each as "Name <address>"), then, for a mail, a blank line and the body. Collections
-// count from 1, as Outlook's do. It knows nothing of its callers: they reach it by name.
+// holds "Name: value" lines (Class: Mail, Contact, DistList, Appointment, Task, Note, Journal or
+// Post; To:, CC:, BCC: and Member: lines may repeat, each as "Name <address>"), then, for a mail,
+// a blank line and the body. Collections count from 1, as Outlook's do. It knows nothing of its callers: they reach it by name.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -129,10 +129,16 @@ namespace Outlook
             return values.Where(v => v.Key == name).Select(v => v.Value);
         }
 
-        /// <summary>Outlook's numbers for the kinds of item: 43 a mail, 40 a contact, 69 a distribution list.</summary>
+        /// <summary>Outlook's numbers for the kinds of item that a Class line names.</summary>
+        private static readonly Dictionary<string, int> classes = new Dictionary<string, int>
+        {
+            { "Appointment", 26 }, { "Contact", 40 }, { "Journal", 42 }, { "Mail", 43 }, { "Note", 44 }, { "Post", 45 }, { "Task", 48 }, { "DistList", 69 }
+        };
+
+        /// <summary>Outlook's number for the kind the item's Class line names; 0 for a kind not known here.</summary>
         public int Class
         {
-            get { return Value("Class") == "Contact" ? 40 : Value("Class") == "DistList" ? 69 : 43; }
+            get { int number; return classes.TryGetValue(Value("Class"), out number) ? number : 0; }
         }
 
         // Mail

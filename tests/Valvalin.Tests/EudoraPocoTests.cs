@@ -57,7 +57,7 @@ namespace Valvalin.Tests
         [Fact]
         public void Folders_AllFoldersThenAllMailBoxes_WithMessagesAttachmentAndInlineImage()
         {
-            File.AppendAllText(Path.Combine(folder, "In.mbx"), "From ???@??? Tue Jan 16 21:05:00 2024\nFrom: carl@example.com\nTo: anna@example.com\nSubject: Report\n\nThe report is attached.\n"
+            File.AppendAllText(Path.Combine(folder, "In.mbx"), "From ???@??? Tue Jan 16 21:05:00 2024\nFrom: carl@example.com\nTo: anna@example.com\nCc: dora@example.com, ed@example.com\nSubject: Report\n\nThe report is attached.\n"
                 + "Attachment Converted: \"" + Path.Combine(folder, "Attach", "report.txt") + "\"\n");
             IClient eudora = new EudoraClientBuilder();
 
@@ -81,6 +81,7 @@ namespace Valvalin.Tests
 
             MimeKit.MimeMessage report = MimeKit.MimeMessage.Load(new MemoryStream(System.Text.Encoding.UTF8.GetBytes(inbox[1])));
             Assert.Equal("Report", report.Subject);
+            Assert.Equal(new[] { "dora@example.com", "ed@example.com" }, report.Cc.Mailboxes.Select(m => m.Address));
             Assert.Equal(new DateTime(2024, 1, 16, 21, 5, 0), report.Date.DateTime);
             Assert.Equal("report.txt", report.Attachments.OfType<MimeKit.MimePart>().Single().FileName);
             Assert.Contains("The report is attached.", report.HtmlBody);

@@ -44,10 +44,16 @@ namespace Valvalin.Tests
             var added = new List<string>();
             ((OutLookClientBuilder)client).MailMessageAdded += (sender, e) => added.Add(((Common.MessageEventArgs)e).MailSubject);
             List<IFolder> folders = ClientDataFolder.Folders(client.Folders);
-            Assert.Equal(new[] { "Contacts 3", "Inbox 2", "Sent 1" }, folders.Select(f => f.Name + " " + f.ItemCount));
+            Assert.Equal(new[] { "Calendar 1", "Contacts 3", "Drafts 1", "Inbox 2", "Sent 1" }, folders.Select(f => f.Name + " " + f.ItemCount));
 
             var read = new List<bool>();
-            List<MimeKit.MimeMessage> inbox = Messages(folders[1], read);
+            // An appointment is no mail; an unsent draft has no sender.
+            Assert.Empty(Messages(folders[0], read));
+            MimeKit.MimeMessage draft = Assert.Single(Messages(folders[2], read));
+            Assert.Equal("Unsent", draft.Subject);
+            Assert.Empty(draft.From);
+            read.Clear();
+            List<MimeKit.MimeMessage> inbox = Messages(folders[3], read);
             Assert.Equal(new[] { true, false }, read);
             MimeKit.MimeMessage lunch = inbox[0], plan = inbox[1];
             Assert.Equal(new[] { "Lunch", "Ben Cole", "ben@example.com", "anna@example.com", "carl@example.com" },
@@ -56,12 +62,12 @@ namespace Valvalin.Tests
             Assert.Contains("Lunch at noon?", lunch.HtmlBody);
             Assert.Equal("ed@example.com", plan.Bcc.Mailboxes.Single().Address);
             Assert.Contains("<p>The <b>plan</b>.</p>", plan.HtmlBody);
-            Assert.Equal(new[] { "Lunch", "Plan" }, added);
+            Assert.Equal(new[] { "Unsent", "Lunch", "Plan" }, added);
 
-            IFolder projects = Assert.Single(ClientDataFolder.Folders(folders[1].Folders));
+            IFolder projects = Assert.Single(ClientDataFolder.Folders(folders[3].Folders));
             Assert.Equal("Project", Assert.Single(Messages(projects, read)).Subject);
             // The contacts folder holds no mail.
-            Assert.Empty(Messages(folders[0], read));
+            Assert.Empty(Messages(folders[1], read));
         }
 
         [Fact]

@@ -73,6 +73,21 @@ namespace Valvalin.Tests
                 new[] { anna.HomeStreet, anna.HomeCity, anna.HomePostalCode, anna.HomePhone, anna.MobilePhone });
             Assert.Equal(new[] { "Ben", "Acme", "Sales", "Mill Road 7", "Shelbyville", "555-0202" },
                 new[] { ben.FirstName, ben.Company, ben.Department, ben.BusinessStreet, ben.BusinessCity, ben.BusinessPhone });
+
+            // An empty address book has no contacts.
+            string empty = Path.GetTempFileName();
+            Environment.SetEnvironmentVariable("NKTWAB_FILE", empty);
+            try
+            {
+                contacts.Clear();
+                foreach (IContact contact in client.Contacts)
+                    contacts.Add(contact);
+                Assert.Empty(contacts);
+            }
+            finally
+            {
+                File.Delete(empty);
+            }
         }
 
         [Fact]

@@ -30,11 +30,11 @@ namespace Valvalin.Tests
         }
 
         [Fact]
-        public void MailBoxParser_GivesEachMessageOnlyItsOwnHeaders_AndTheDateOfItsFromLine()
+        public void MailBoxParser_GivesEachMessageOnlyItsOwnHeaders_AndItsDateHeadersDateElseItsFromLines()
         {
             string mbox = Path.GetTempFileName();
             File.WriteAllText(mbox,
-                "From ben@example.com Mon Jan 15 14:30:00 2024\nFrom: ben@example.com\nTo: anna@example.com\nCc: carl@example.com\nSubject: Lunch\n\nLunch at noon?\n"
+                "From ben@example.com Mon Jan 15 14:30:00 2024\nFrom: ben@example.com\nTo: anna@example.com, ed@example.com\nCc: carl@example.com\nSubject: Re: Lunch\nDate: Sat, 09 Mar 2024 17:05:09 +0100\n\nLunch at noon?\n"
                 + "From dora@example.com Tue Jan 16 21:05:00 2024\nFrom: dora@example.com\nTo: anna@example.com\n\nNo subject here.\n");
             try
             {
@@ -43,8 +43,10 @@ namespace Valvalin.Tests
 
                 Assert.Equal(2, parser.GetEmails().Count);
                 Chilkat.Email lunch = parser.GetEmails()[0], second = parser.GetEmails()[1];
-                Assert.Equal("Lunch", lunch.Subject);
-                Assert.Equal(new DateTime(2024, 1, 15, 14, 30, 0), lunch.EmailDate);
+                // The whole subject, each To address and the Date header's date.
+                Assert.Equal("Re: Lunch", lunch.Subject);
+                Assert.Contains("To: anna@example.com, ed@example.com", lunch.GetMime());
+                Assert.Equal(new DateTimeOffset(2024, 3, 9, 17, 5, 9, TimeSpan.FromHours(1)).LocalDateTime, lunch.EmailDate);
                 Assert.Contains("Lunch at noon?", lunch.GetMime());
                 Assert.Equal("dora@example.com", second.FromAddress);
                 Assert.Equal("", second.Subject);

@@ -190,7 +190,7 @@ namespace Valvalin.Common
             string[] values;
             foreach (string header_string in sr)
             {
-                values = header_string.Split(new char[] { ':' });
+                values = header_string.Split(new char[] { ':' }, 2);	//the value is all after the name's colon
                 if (header_string.StartsWith("From")) header.From = values[1];
                 else if (header_string.StartsWith("To")) header.To = values[1];
                 else if (header_string.StartsWith("Date")) header = BuildHeaderDate(header, values);
@@ -201,16 +201,15 @@ namespace Valvalin.Common
             SetHeaderInfo(header);
         }
 
+        /// <summary>
+        /// A Date: header that parses gives the message's date, written in the From_ line's form;
+        /// else the From_ line's date stays.
+        /// </summary>
         protected virtual MimeHeader BuildHeaderDate(MimeHeader header, string[] values)
         {
-            try
-            {
-                header.Date = values[1] + ":" + values[2] + ":" + values[3];
-            }
-            catch (Exception)
-            {
-                header.Date = System.DateTime.Now.ToString();
-            }
+            DateTime date;
+            if (DateTime.TryParse(values[1], System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out date))
+                header.Date = date.ToString("ddd MMM dd HH:mm:ss yyyy", System.Globalization.CultureInfo.InvariantCulture);
             return header;
         }
 
