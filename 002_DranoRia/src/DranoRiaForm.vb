@@ -48,6 +48,8 @@ Public Class DranoRiaForm
 
     Private Sub StartIcon()
         _IconAnimator = New IconAnimator
+        ' The first image is given on the form's thread, so the tray window gets this thread's clicks.
+        _IconAnimator._TrayIcon.Icon = My.Resources.Funds
         _IconAnimator._TrayIcon.ContextMenuStrip = NotifyIconContextMenuStrip
         AddHandler _IconAnimator._TrayIcon.Click, AddressOf IconClicked
     End Sub

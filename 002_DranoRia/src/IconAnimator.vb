@@ -52,6 +52,7 @@ Public Class IconAnimator
             If disposing Then
                 If Not _TrayIcon Is Nothing Then
                     _TrayIcon.Icon = Nothing
+                    _TrayIcon.Dispose()
                     _TrayIcon = Nothing
                 End If
             End If

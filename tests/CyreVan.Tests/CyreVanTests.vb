@@ -101,26 +101,3 @@ Public Class CyreVanTests
         _Install.Dispose()
     End Sub
 End Class
-
-''' <summary>
-''' A display of the tests' own, under the openbox window manager; the tests' processes use it.
-''' </summary>
-Public Class PrivateDisplay
-    Implements IDisposable
-
-    Private ReadOnly _Display As String = ":" & (70 + New Random().Next(20))
-    Private ReadOnly _Xvfb As Process = Process.Start("Xvfb", _Display & " -screen 0 1024x768x24")
-    Private ReadOnly _WindowManager As Process
-
-    Public Sub New()
-        Environment.SetEnvironmentVariable("DISPLAY", _Display)
-        InstallCopy.WaitUntil(Function() File.Exists("/tmp/.X11-unix/X" & _Display.Substring(1)), 10)
-        _WindowManager = Process.Start("openbox")
-        Thread.Sleep(1000)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _WindowManager.Kill()
-        _Xvfb.Kill()
-    End Sub
-End Class

@@ -61,7 +61,14 @@ Public Class InstallCopy
     ''' The titles of the display's windows, as xwininfo lists them.
     ''' </summary>
     Public Shared Function WindowTitles() As String
-        Dim info As New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Return Output("xwininfo", "-root -tree")
+    End Function
+
+    ''' <summary>
+    ''' What a program (an X tool) prints on standard output.
+    ''' </summary>
+    Public Shared Function Output(ByVal program As String, ByVal arguments As String) As String
+        Dim info As New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using p As Process = Process.Start(info)
             Dim text As String = p.StandardOutput.ReadToEnd()
             p.WaitForExit()
