@@ -4,7 +4,8 @@
 // each directory in it is a store, each directory below a folder, each file an item. An item file
 // holds "Name: value" lines (Class: Mail, Contact, DistList, Appointment, Task, Note, Journal or
 // Post; To:, CC:, BCC: and Member: lines may repeat, each as "Name <address>"), then, for a mail,
-// a blank line and the body. Collections count from 1, as Outlook's do. It knows nothing of its callers: they reach it by name.
+// a blank line and the body. Collections count from 1, as Outlook's do. It knows nothing of its
+// callers: they reach it by name.
 using System;
 using System.Collections.Generic;
 using System.IO;
