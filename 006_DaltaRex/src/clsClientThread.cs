@@ -98,18 +98,20 @@ namespace DaltaRex
             }
             catch (Exception e)
             {
+                mSocket.Close();
                 mstrErrorString = "Error Conntacting DNS";
                 return mstrErrorString;
             }
             IPAddress[] addr = IPHost.AddressList;
-                IPAddress address = addr[0];
+                IPAddress address = Array.Find(addr, a => a.AddressFamily == AddressFamily.InterNetwork);
 
 
-                int int_tmp_ServerPort = Convert.ToInt16(mintServerPort);
+                int int_tmp_ServerPort = mintServerPort;
                     IPEndPoint remoteEndPoint = new IPEndPoint(address, int_tmp_ServerPort);
                     lngRtrnCode = Connect(remoteEndPoint);
                     if (lngRtrnCode != 0)
                     {
+                        mSocket.Close();
                         return mstrErrorString;
                     }
 
@@ -366,7 +368,7 @@ namespace DaltaRex
                         mlngDataRecvStartTime = System.Environment.TickCount;
                     }
 
-                    if (mintDataLengthRecv < mintExpectedDataLength)
+                    if (mintDataLengthRecv < mintExpectedDataLength && intRecv > 0)
                     {
                         ReceiveData();
                     }

@@ -69,7 +69,7 @@ namespace DaltaRex
         //--------------------------------------------------------------------
         {
             IPHostEntry IPHost = Dns.GetHostEntry(Dns.GetHostName());
-            IPAddress IP = (IPAddress)IPHost.AddressList[0];
+            IPAddress IP = Array.Find(IPHost.AddressList, a => a.AddressFamily == System.Net.Sockets.AddressFamily.InterNetwork);
             return IP.ToString();
         }
         //--------------------------------------------------------------------
@@ -159,7 +159,7 @@ namespace DaltaRex
                 XmlNode nodFound = node.SelectSingleNode(nodename);
                 if (nodFound == null) { return 0; }
                 strRetVal = nodFound.InnerText;
-                sRetVal = float.Parse(strRetVal);
+                sRetVal = float.Parse(strRetVal, System.Globalization.CultureInfo.InvariantCulture);
             }
             catch (Exception) { }
             return sRetVal;
@@ -175,7 +175,7 @@ namespace DaltaRex
                 XmlNode nodFound = node.SelectSingleNode(nodename);
                 if (nodFound == null) { return 0; }
                 strRetVal = nodFound.InnerText;
-                dblRetVal = decimal.Parse(strRetVal);
+                dblRetVal = decimal.Parse(strRetVal, System.Globalization.CultureInfo.InvariantCulture);
             }
             catch (Exception) { }
             return dblRetVal;

@@ -61,19 +61,21 @@ namespace DaltaRex
 					clsCommon.AddNodeAndText(xmlDoc, root, "TotalData", "0");
 					
 					//Write the new file and lock it up
-					blnErrorLoading = true; //Have to set to true so I can write it
+					blnErrorLoading = false; //A new file has no loading error, so it can be written
 					WriteConfig();
 				}
 				else //The file probably got corrupt
 				{
 					blnErrorLoading = true;
+					xmlDoc = new XmlDocument(); //Reads give the defaults
+					xmlDoc.AppendChild(xmlDoc.CreateNode(XmlNodeType.Element, "xml", null));
 				}
 			}
 		}
 
 		public int WriteConfig()
 		{	
-			if(blnErrorLoading == false)
+			if(blnErrorLoading == true) //A file that did not load is not overwritten
 			{
 				return 0;
 			}
@@ -187,7 +189,8 @@ namespace DaltaRex
 			root = xmlDoc.SelectSingleNode("//" + section);
 			if(root == null)
 			{
-				root = clsCommon.AddNodeAndText(xmlDoc, root, element, strValue); 
+				root = clsCommon.AddNode(xmlDoc, xmlDoc.SelectSingleNode("//xml"), section);
+				clsCommon.AddNodeAndText(xmlDoc, root, element, strValue);
 			}
 			else
 			{

@@ -41,7 +41,7 @@ namespace DaltaRex
 		{
 			XmlNode node  = clsCommon.AddNode(doc, root,"DetailFileInfo");
 			clsCommon.AddNodeAndText(doc, node,"FileName", mstrFileName);
-			clsCommon.AddNodeAndText(doc, node,"FileDate", mdtmFileDate.ToString());
+			clsCommon.AddNodeAndText(doc, node,"FileDate", mdtmFileDate.ToString(System.Globalization.CultureInfo.InvariantCulture));
 			clsCommon.AddNodeAndText(doc, node,"FileSize", mi32FileSize.ToString());
 
 			return 0;
@@ -50,7 +50,7 @@ namespace DaltaRex
 		public int Unpackage(XmlNode node)
 		{
 			mstrFileName = clsCommon.GetNodeValue(node,"FileName");
-			mdtmFileDate = DateTime.Parse(clsCommon.GetNodeValue(node,"FileDate"));
+			mdtmFileDate = DateTime.Parse(clsCommon.GetNodeValue(node,"FileDate"), System.Globalization.CultureInfo.InvariantCulture);
 			mi32FileSize = int.Parse(clsCommon.GetNodeValue(node,"FileSize"));
 
 			return 0;

@@ -141,7 +141,7 @@ namespace DaltaRex
                 mstrClientIPAddr = clsCommon.GetNodeValue(documentXML, "//RequestHeader//ClientIPAddr");
                 mstrClientVersion = clsCommon.GetNodeValue(documentXML, "//RequestHeader//ClientVersion");
                 mstrClientSignature = clsCommon.GetNodeValue(documentXML, "//RequestHeader//ClientSignature");
-                mstrClientExecutableName = clsCommon.GetNodeValue(documentXML, "//RequestHeader//ClientExecutableName");
+                mstrClientExecutableName = clsCommon.GetNodeValue(documentXML, "//RequestHeader//EXEName");
                 mstrControlVersion = clsCommon.GetNodeValue(documentXML, "//RequestHeader//ControlVersion");
                 mstrMachineID = clsCommon.GetNodeValue(documentXML, "//RequestHeader//WorkstationID");
                 mstrUserID = clsCommon.GetNodeValue(documentXML, "//RequestHeader//UserID");

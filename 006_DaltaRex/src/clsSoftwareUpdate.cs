@@ -35,11 +35,6 @@ namespace DaltaRex
 			mstrCurrentActivity = "Starting";
 			mblnStatusChanged = true;
 
-			mThread = new System.Threading.Thread(new System.Threading.ThreadStart(ThreadProc));
-			mThread.Name = "Thread Software Update Check";
-			mThread.IsBackground = true;
-			mThread.Start();
-
 			if(strSoftwareUpateDir.Substring(strSoftwareUpateDir.Length - 1, 1) != "\\") //Add the final "\", if needed
 			{
 				mstrSoftwareUpateDir = strSoftwareUpateDir + "\\";
@@ -48,6 +43,11 @@ namespace DaltaRex
 			{
 				mstrSoftwareUpateDir = strSoftwareUpateDir;
 			}
+
+			mThread = new System.Threading.Thread(new System.Threading.ThreadStart(ThreadProc));
+			mThread.Name = "Thread Software Update Check";
+			mThread.IsBackground = true;
+			mThread.Start();
 
 			return 0;
 		}
@@ -212,7 +212,7 @@ namespace DaltaRex
 						bytSoftwareUpdate = new byte[FileInfoRec.i32FileSize];
 						bytSoftwareUpdate = Convert.FromBase64String(MSGetRequest.strRtrnFileData);
 			
-						fsNewFile.Write(bytSoftwareUpdate, 0, FileInfoRec.i32FileSize);
+						fsNewFile.Write(bytSoftwareUpdate, 0, Math.Min(FileInfoRec.i32FileSize, bytSoftwareUpdate.Length));
 						fsNewFile.Flush();
 						fsNewFile.Close();
 

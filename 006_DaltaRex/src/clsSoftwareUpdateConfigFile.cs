@@ -137,7 +137,7 @@ namespace DaltaRex
 
 			//------ Data Payload ------ //
 			XmlNode node  = clsCommon.AddNode(doc,docElem,"UpdateInfo");
-			clsCommon.AddNodeAndText(doc, node,"LastUpdate", mdtmLastUpdate.ToString());
+			clsCommon.AddNodeAndText(doc, node,"LastUpdate", mdtmLastUpdate.ToString(System.Globalization.CultureInfo.InvariantCulture));
 			clsCommon.AddNodeAndText(doc, node,"FileCnt",mi32FileCnt.ToString());
 		
 			for(int i32Index = 0; i32Index < maryFileRecs.Count; i32Index++)
@@ -158,7 +158,7 @@ namespace DaltaRex
 			{
 				//The Data
 				mi32FileCnt = int.Parse(clsCommon.GetNodeValue(doc,"//UpdateInfo//FileCnt"));
-				mdtmLastUpdate  = DateTime.Parse(clsCommon.GetNodeValue(doc,"//UpdateInfo//LastUpdate"));
+				mdtmLastUpdate  = DateTime.Parse(clsCommon.GetNodeValue(doc,"//UpdateInfo//LastUpdate"), System.Globalization.CultureInfo.InvariantCulture);
 			
 				XmlNodeList nodes = doc.SelectNodes("//DetailFileInfo");
 				foreach (XmlNode nd in nodes)

@@ -20,13 +20,21 @@ namespace DaltaRex.Tests
             var again = new clsConfigFile(file);
             Assert.Equal(machineID, again.strMachineID);
             Assert.Equal(0, again.intNumberSamples);
+
+            again.intNumberSamples = 7;
+            again.WriteConfig();
+            Assert.Equal(7, new clsConfigFile(file).intNumberSamples);
         }
 
         [Fact]
         public void ACorruptFileDoesNotThrow()
         {
             File.WriteAllText(file, "not encrypted at all");
-            new clsConfigFile(file);
+            var config = new clsConfigFile(file);
+            config.intNumberSamples = 3;
+            Assert.Equal(3, config.intNumberSamples);
+            Assert.Equal("", config.strMachineID);
+            config.WriteConfig();
             Assert.Equal("not encrypted at all", File.ReadAllText(file));
         }
 

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Threading;
 using DaltaRex;
@@ -16,8 +17,8 @@ namespace DaltaRex.Tests
     {
         private readonly string root = Path.Combine(Path.GetTempPath(), "daltarex-" + Guid.NewGuid().ToString("N"));
         private readonly string served, install, updates;
-        // Not the default port, which CyreVan's tests use; clsClientThread takes ports up to 32767.
-        private const int port = 18201;
+        // Not the default port, which CyreVan's tests use; above 32767, as any port may be.
+        private const int port = 38201;
         private global::UpdateServer.UpdateServer server;
         private readonly DateTime fileDate = new DateTime(2026, 1, 2, 3, 4, 5);
 
@@ -102,6 +103,26 @@ namespace DaltaRex.Tests
             Check();
             Assert.Equal(new[] { "b.txt" }, Downloaded());
             Assert.Equal("second, changed", File.ReadAllText(Path.Combine(updates, "b.txt")));
+        }
+
+        [Fact]
+        public void UpdateCfgWrittenUnderOneCultureIsReadUnderAnother()
+        {
+            Serve("a.txt", "first", fileDate.AddDays(18)); // a day that is no month
+            StartServer();
+            try
+            {
+                CultureInfo.DefaultThreadCurrentCulture = new CultureInfo("de-DE");
+                Check();
+                File.Delete(Path.Combine(updates, "a.txt"));
+                CultureInfo.DefaultThreadCurrentCulture = new CultureInfo("en-US");
+                Assert.Equal("Done", Last(Check()));
+                Assert.Empty(Downloaded());
+            }
+            finally
+            {
+                CultureInfo.DefaultThreadCurrentCulture = null;
+            }
         }
 
         [Theory]
