@@ -112,8 +112,13 @@ namespace DevExpress.XtraScheduler {
 		protected override void OnRemoveComplete(int index, object value) {
 			base.OnRemoveComplete(index, value);
 			MappingBase mapping = value as MappingBase;
-			if (NameHash.Contains(mapping.Name))
+			if (NameHash[mapping.Name] == mapping) {
 				NameHash.Remove(mapping.Name);
+				// Another mapping of the same name is found by it again.
+				foreach (MappingBase other in List)
+					if (other.Name == mapping.Name)
+						NameHash[other.Name] = other;
+			}
 		}
 		#endregion
 		protected override void OnClearComplete() {
@@ -169,6 +174,11 @@ namespace DevExpress.XtraScheduler {
 		}
 		#endregion
 		void OnMappingChanged(object sender, EventArgs e) {
+			// A renamed mapping is found under its new name only.
+			foreach (object name in new ArrayList(NameHash.Keys))
+				if (NameHash[name] == sender)
+					NameHash.Remove(name);
+			NameHash[((MappingBase)sender).Name] = sender;
 			OnCollectionChanged();
 		}
 		#region Add

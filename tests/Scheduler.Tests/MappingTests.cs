@@ -42,6 +42,8 @@ namespace Scheduler.Tests
             Assert.Equal("Anna", resources[0].Caption);
             Assert.Equal(Color.Red.ToArgb(), resources[0].Color.ToArgb());
             Assert.Equal(Color.Empty, resources[1].Color);
+            Assert.Equal(255, manager.Mappings["Color"].GetValue(resources[0]));
+            Assert.Equal(DBNull.Value, manager.Mappings["Color"].GetValue(resources[1]));
 
             manager.MappingInfo.Id = "";
             Assert.Empty(manager.Items);
@@ -70,9 +72,13 @@ namespace Scheduler.Tests
             room.Member = "Caption";
             Assert.Equal("Anna", Resources(manager)[0].CustomFields["Office"]);
 
+            room.Name = "Desk";
+            Assert.Same(room, manager.CustomFieldMappings["Desk"]);
+            Assert.Null(manager.CustomFieldMappings["Office"]);
+
             manager.CustomFieldMappings.Remove(room);
             room.Member = "Room";
-            Assert.Null(Resources(manager)[0].CustomFields["Office"]);
+            Assert.Null(Resources(manager)[0].CustomFields["Desk"]);
         }
 
         [Fact]

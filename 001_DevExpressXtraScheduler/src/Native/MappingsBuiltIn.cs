@@ -26,7 +26,13 @@ namespace DevExpress.XtraScheduler.Native {
 		#endregion
 		public override string Name { get { return "Color"; } set { } }
 		public override Type Type { get { return typeof(Color); } }
-		protected override object GetValueCore(PersistentObject obj) { return ((Resource)obj).Color; }
+		/// <summary>
+		/// The OLE colour integer that SetValueCore reads; Color.Empty gives DBNull.
+		/// </summary>
+		protected override object GetValueCore(PersistentObject obj) {
+			Color color = ((Resource)obj).Color;
+			return color.IsEmpty ? (object)DBNull.Value : ColorTranslator.ToOle(color);
+		}
 		protected override void SetValueCore(PersistentObject obj, object val) {
 			// The column holds an OLE colour integer, laid out low byte red. For example, 255
 			// gives pure red. DBNull gives Color.Empty instead.
