@@ -18,8 +18,8 @@ Public Class frmMain
             blnActivated = True
             Try
 
-                If Not System.IO.Directory.Exists(System.Environment.CurrentDirectory & "\softwareupdate\") Then
-                    System.IO.Directory.CreateDirectory(System.Environment.CurrentDirectory & "\softwareupdate\")
+                If Not System.IO.Directory.Exists(Application.StartupPath() & "\softwareupdate\") Then
+                    System.IO.Directory.CreateDirectory(Application.StartupPath() & "\softwareupdate\")
                 End If
 
                 Dim udServerAddress As New clsUpdateServerFile
@@ -66,9 +66,13 @@ Public Class frmMain
 
         Dim moReader As New System.IO.StreamReader(Application.StartupPath() & "\pk.smd")
 
-        Dim strData As String = mobjEncryption.DecryptData(moReader.ReadToEnd())
-        moReader.Close()
-        moReader.Dispose()
+        Dim strData As String
+        Try
+            strData = mobjEncryption.DecryptData(moReader.ReadToEnd())
+        Finally
+            moReader.Close()
+            moReader.Dispose()
+        End Try
         Return strData
     End Function
 
@@ -85,7 +89,7 @@ Public Class frmMain
             If Not blnUpdatingFiles Then
                 If Not blnAppStarted Then
                     blnAppStarted = True
-                    Process.Start(Environment.CurrentDirectory & "\qixitstart.exe")
+                    Process.Start(Application.StartupPath() & "\qixitstart.exe")
                 End If
             End If
             mstrCurrentStatus = "Starting Application"
@@ -100,7 +104,7 @@ Public Class frmMain
 
     Private Function UpdateFiles() As Boolean
         On Error GoTo ErrorHandlerErr
-        Dim dir As New System.IO.DirectoryInfo(Environment.CurrentDirectory & "\softwareupdate\")
+        Dim dir As New System.IO.DirectoryInfo(Application.StartupPath() & "\softwareupdate\")
 
         Dim arrFiles() As IO.FileInfo = dir.GetFiles()
 
@@ -117,7 +121,7 @@ Public Class frmMain
                     p.WaitForExit()
                     System.IO.File.Delete(fInfo.FullName)
                 Else
-                    System.IO.File.Copy(fInfo.FullName, Environment.CurrentDirectory & "\" & fInfo.Name, True)
+                    System.IO.File.Copy(fInfo.FullName, Application.StartupPath() & "\" & fInfo.Name, True)
                     System.IO.File.Delete(fInfo.FullName)
                 End If
             End If

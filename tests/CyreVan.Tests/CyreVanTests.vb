@@ -76,6 +76,15 @@ Public Class CyreVanTests
     End Sub
 
     <Fact>
+    Public Sub StartedFromAnotherFolderItUpdatesItsOwnFolder()
+        File.WriteAllText(Path.Combine(_Served, "readme.txt"), "new readme")
+        StartServer()
+        _Background.Add(_Install.Start("CyreVan.exe", workingDirectory:=_Served))
+        Assert.True(InstallCopy.WaitUntil(Function() _Install.MailClientStarts = 1, 60))
+        Assert.Equal("new readme", File.ReadAllText(_Install.FilePath("readme.txt")))
+    End Sub
+
+    <Fact>
     Public Sub WithTheServerDownTheApplicationStartsAnyway()
         StartServer().Kill()
         RunCyreVanUntilTheApplicationStarts(1)

@@ -39,8 +39,8 @@ Public Class InstallCopy
         End Get
     End Property
 
-    Public Function Start(ByVal program As String, Optional ByVal arguments As String = "", Optional ByVal pathFirst As String = Nothing) As Process
-        Dim info As New ProcessStartInfo("mono", """" & FilePath(program) & """ " & arguments) With {.WorkingDirectory = Folder, .UseShellExecute = False}
+    Public Function Start(ByVal program As String, Optional ByVal arguments As String = "", Optional ByVal pathFirst As String = Nothing, Optional ByVal workingDirectory As String = Nothing) As Process
+        Dim info As New ProcessStartInfo("mono", """" & FilePath(program) & """ " & arguments) With {.WorkingDirectory = If(workingDirectory, Folder), .UseShellExecute = False}
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         If pathFirst IsNot Nothing Then info.EnvironmentVariables("PATH") = pathFirst & ":" & Environment.GetEnvironmentVariable("PATH")
         Return Process.Start(info)
