@@ -165,9 +165,9 @@ namespace Valvalin
         /// <param name="content">String containing X-Man Mork formatted data</param>
         public virtual void ParseMorkFormatContents(string content)
         {
-            // formattedContent is appended to and never cleared, so a second call on the same
-            // parser rescans the first content again from position zero.
+            // formattedContent holds this call's content alone, scanned from position zero.
             StringBuilder containerBuilder = new StringBuilder();
+            formattedContent.Length = 0;
             formattedContent.Append(content);
             index = 0;
             // The loop runs while index equals the length, so the last pass matches against an
@@ -329,20 +329,19 @@ namespace Valvalin
 
                 //check for loose row match outside of a table
                 columnDictionaryMatch = new Regex(expression.RowExpression);
-                // The row pattern is not anchored with ^, so this can match a row further ahead in
-                // the text, and the index then moves only by the match length, not to the end of
-                // that row.
+                // The row pattern is not anchored with ^, so only a row at the current position is
+                // taken; a row further ahead is reached as the index moves on. A row before any
+                // table has no table to go into and is skipped the same way.
                 Match looseRow = columnDictionaryMatch.Match(formattedContent.ToString().Substring(index));
 
-                if (looseRow.Success)
+                if (looseRow.Success && looseRow.Index == 0 && currentTable != null)
                 {
                     if (Transaction)
                     {
                         if (looseRow.Groups[2].Value.Contains("-"))
                         {
                             string find = looseRow.Groups[2].Value.Replace("-", "");
-                            // A loose row goes into whatever table was matched last; if no table
-                            // has appeared yet, currentTable is null and this call throws.
+                            // A loose row goes into whatever table was matched last.
                             currentTable.SetSearchID(find.Trim());
                             currentTable.DeleteRow(find.Trim());
                         }

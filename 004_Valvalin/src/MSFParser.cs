@@ -41,8 +41,8 @@ namespace Valvalin
         public override void ParseMorkFormatContents(string content)
         {
             StringBuilder containerBuilder = new StringBuilder();
-            // As in the base class, content builds up across calls and every call scans again from
-            // the start.
+            // As in the base class, each call scans its own content alone from the start.
+            formattedContent.Length = 0;
             formattedContent.Append(content);
             index = 0;
             // The loop also runs at index equal to the length, so one pass sees an empty string;
@@ -189,7 +189,8 @@ namespace Valvalin
                 columnDictionaryMatch = new Regex(expression.RowExpression);
                 Match looseRow = columnDictionaryMatch.Match(formattedContent.ToString().Substring(index));
 
-                if (looseRow.Success)
+                // Only a row at the current position is taken, as in the base class.
+                if (looseRow.Success && looseRow.Index == 0)
                 {
                     if (Transaction)
                     {
@@ -209,13 +210,11 @@ namespace Valvalin
                                 {
                                     if (msgID.Contains("-"))
                                     {
-                                        // For a deleted ID the table key is the ID without its
-                                        // leading "-". The row delete still uses "-5A" with its
-                                        // minus sign, and the new row built here is filled but
-                                        // never added to any table.
-                                        currentTable = db.GetCurrentTable(msgID.Substring(1));
-                                        currentTable.SetSearchID(msgID);
-                                        currentTable.DeleteRow(msgID);
+                                        // A deleted ID is removed, without its leading "-", from the
+                                        // current table; the row built here is filled but never
+                                        // added to any table.
+                                        currentTable.SetSearchID(msgID.Substring(1));
+                                        currentTable.DeleteRow(msgID.Substring(1));
                                         Row newRow = new Row();
                                         AddCells(newRow, looseRow.Groups[0].Value);
                                         SetIndex(looseRow.Length);
@@ -224,19 +223,17 @@ namespace Valvalin
                                     }
                                     else
                                     {
-                                        // A row update looks up a table whose ID equals the row
-                                        // ID, so the row ID must also name a loaded table or
-                                        // currentTable becomes whatever GetCurrentTable returns
-                                        // for a missing key.
-                                        currentTable = db.GetCurrentTable(msgID);
+                                        // A row update goes to the row of that ID in the current
+                                        // table, as the other loose rows do.
                                         Row findRow = currentTable.GetRow(msgID);
                                         if (findRow != null)
                                             UpdateCells(findRow, looseRow.Groups[0].Value);
                                         else
                                         {
+                                            // A row not found yet is added with its ID.
                                             Row newRow = new Row();
-                                            // This row gets cells but no ID and is not added to
-                                            // any table, so it is dropped when the loop continues.
+                                            newRow.ID = msgID;
+                                            AddTableRow(newRow);
                                             AddCells(newRow, looseRow.Groups[0].Value);
                                         }
                                         SetIndex(looseRow.Length);

@@ -57,7 +57,7 @@ namespace Valvalin.Tests
         [Fact]
         public void Folders_AllFoldersThenAllMailBoxes_WithMessagesAttachmentAndInlineImage()
         {
-            File.AppendAllText(Path.Combine(folder, "In.mbx"), "From ???@??? Tue Jan 16 21:05:00 2024\nFrom: carl@example.com\nTo: anna@example.com\nCc: dora@example.com, ed@example.com\nSubject: Report\n\nThe report is attached.\n"
+            File.AppendAllText(Path.Combine(folder, "In.mbx"), "From ???@??? Tue Jan 16 21:05:00 2024\nFrom: carl@example.com\nTo: anna@example.com\nCc: dora@example.com, ed@example.com\nSubject: Report\n\nThe report is attached.\nChart: cid:photo.png@1\n"
                 + "Attachment Converted: \"" + Path.Combine(folder, "Attach", "report.txt") + "\"\n");
             IClient eudora = new EudoraClientBuilder();
 
@@ -85,6 +85,7 @@ namespace Valvalin.Tests
             Assert.Equal(new DateTime(2024, 1, 16, 21, 5, 0), report.Date.DateTime);
             Assert.Equal("report.txt", report.Attachments.OfType<MimeKit.MimePart>().Single().FileName);
             Assert.Contains("The report is attached.", report.HtmlBody);
+            Assert.Contains("Chart: cid:" + report.BodyParts.Single(part => part.ContentId != null).ContentId, report.HtmlBody);
         }
 
         [Fact]

@@ -114,6 +114,7 @@ namespace Valvalin.Tests
                 new[] { anna.DisplayAs, anna.POP3Server, anna.POP3UserName, anna.SMTPServer, anna.SMTPEmailAddress });
             Assert.Equal(new ulong[] { 995, 587 }, new[] { anna.POP3Port, anna.SMTPPort });
             Assert.True(anna.POP3LeaveOnServer);
+            Assert.True(anna.IsEmailMatch("anna@example.com"));
         }
     }
 }

@@ -27,6 +27,10 @@ namespace Valvalin.Tests
             Row ben = table.GetRow("2");
             Assert.Equal("Benjamin", ben.GetCell("FirstName").Atom);
             Assert.Equal("ben@example.com", ben.GetCell("PrimaryEmail").Atom);
+
+            // A second content is parsed alone, and a row after unparsed text is added once.
+            parser.ParseMorkFormatContents("                    [3(^83=Carl)]");
+            Assert.Equal(new[] { "1", "2", "3" }, table.GetRows.ConvertAll(r => r.ID));
         }
 
         [Fact]

@@ -139,11 +139,17 @@ namespace Valvalin.Common
                 cidText = cMsg.AddRelatedFile(inlineImagePath);
                 startingIndex = line.IndexOf(imageFileName);
 				count = line.IndexOf('"', startingIndex + 1);
+                if (count < 0) count = line.Length;	//no closing quote: the name runs to the line's end
                 length = count - startingIndex;
                 
                 convertedLine = line.Remove(startingIndex, length);
                 convertedLine = convertedLine.Insert(startingIndex, cidText);
                 sb.Append(convertedLine);
+                sb.Append("\n");
+            }
+            else
+            {
+                sb.Append(line);	//a missing image leaves its line as it is
                 sb.Append("\n");
             }
         }
@@ -277,7 +283,8 @@ namespace Valvalin.Common
             {
                 int startIndex = line.IndexOf('"');
                 int endIndex = line.LastIndexOf('"');
-                filename = line.Substring(startIndex + 1, (endIndex - startIndex) - 1);
+                if (endIndex > startIndex)
+                    filename = line.Substring(startIndex + 1, (endIndex - startIndex) - 1);
             }
             return filename;
         }

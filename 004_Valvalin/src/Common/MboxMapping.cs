@@ -31,7 +31,7 @@ namespace Valvalin.Common
         {
             ht.Add("In", "Inbox");
             ht.Add("Out", "Outbox");
-            ht.Add("Trash", "Junk");
+            ht.Add("Trash", "Deleted");
             ht.Add("Deleted Items", "Deleted");
             ht.Add("Sent Items", "Sent");
             ht.Add("Junk E-mail", "Junk");

@@ -178,7 +178,7 @@ namespace Valvalin.Eudora
 		protected override void BuildAccountMatches()
 		{				
 			AddEmailAccount(info.POP3EmailAddress);
-			AddEmailAccount(info.SMTPDisplayName);
+			AddEmailAccount(info.SMTPEmailAddress);
 			AddEmailAccount(info.POP3UserName);
 			AddEmailAccount(info.SMTPUserName);
 			AddEmailAccount(info.ReplyToAddress);

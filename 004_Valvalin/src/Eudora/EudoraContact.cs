@@ -667,7 +667,7 @@ namespace Valvalin.Eudora
         {
             get
             {
-                return info.OtherPhone;
+                return info.OtherPhone2;
             }
         }
     }

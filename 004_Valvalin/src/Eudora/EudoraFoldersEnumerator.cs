@@ -161,9 +161,9 @@ namespace Valvalin.Eudora
 
         public void Reset()
         {
-            // Sets beforeFirst to false, so after a Reset the first-call setup in MoveNext does
-            // not run again.
-            beforeFirst = false;
+            // Sets beforeFirst to true, so after a Reset the first-call setup in MoveNext runs
+            // again.
+            beforeFirst = true;
             foldersIndex = -1;
             folderEnd = false;
             infoProcessed = false;

@@ -122,7 +122,7 @@ namespace Valvalin.OutLook
         protected override void BuildAccountMatches()
         {
             AddEmailAccount(info.POP3EmailAddress);
-            AddEmailAccount(info.SMTPDisplayName);
+            AddEmailAccount(info.SMTPEmailAddress);
             AddEmailAccount(info.POP3UserName);
             AddEmailAccount(info.SMTPUserName);
         }

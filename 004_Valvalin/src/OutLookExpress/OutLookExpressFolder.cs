@@ -73,7 +73,8 @@ namespace Valvalin.OutLookExpress
 
         public void NewMessage(string message)
         {
-            OnNewMessage(message);
+            if (OnNewMessage != null)
+                OnNewMessage(message);
         }
     }
 }

@@ -35,7 +35,6 @@ namespace Valvalin.OutLookExpress
             OutLookExpressFolder oeFolder = new OutLookExpressFolder();
             oeFolder.SetFolder(folder);
             oeFolder.SetFolderName(folder.Name());
-            oeFolder.OnNewMessage += delegate(string msg) { };
             folders.Add(oeFolder);
         }
 

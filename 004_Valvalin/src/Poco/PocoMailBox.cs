@@ -59,6 +59,7 @@ namespace Valvalin.Poco
                     }
                 }
             }
+            reader.Close();
 
             // Flushes the last message, because no separator follows it. A file with no separator
             // yields no messages.
