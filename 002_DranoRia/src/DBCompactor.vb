@@ -58,7 +58,8 @@ Public Class DBCompactor
             If File.Exists(Fs) Then File.Delete(Fs)
             If File.Exists(DatabasePath()) Then
                 oEngine.Compact(CompactConnectionString)
-                'Rename the Files
+                'Rename the Files; a renamed copy left by an earlier run is the old database
+                If File.Exists(Fr) Then File.Delete(Fr)
                 File.Move(Fe, Fr)
                 File.Move(Fs, Fe)
 

@@ -27,19 +27,20 @@ Public Class IconAnimator
     ''' No SynchronizingObject is set, so this runs on a thread-pool thread.
     ''' </summary>
     Private Sub _Timer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles _Timer.Elapsed
-        ' Dispose sets the tray icon to Nothing, yet ticks can still arrive.
-        If _TrayIcon IsNot Nothing Then
+        ' Dispose sets the tray icon to Nothing, yet ticks can still arrive: the icon is read once.
+        Dim trayIcon As NotifyIcon = _TrayIcon
+        If trayIcon IsNot Nothing Then
             Select Case _IconNum
                 Case 1
-                    _TrayIcon.Icon = My.Resources.Funds
+                    trayIcon.Icon = My.Resources.Funds
                     _IconNum = 2
                     _Timer.Interval = 1000
                 Case 2
-                    _TrayIcon.Icon = My.Resources.BarGraph
+                    trayIcon.Icon = My.Resources.BarGraph
                     _IconNum = 3
                     _Timer.Interval = 300
                 Case 3
-                    _TrayIcon.Icon = My.Resources.Linegraph
+                    trayIcon.Icon = My.Resources.Linegraph
                     _IconNum = 1
                     _Timer.Interval = 300
             End Select
@@ -50,6 +51,7 @@ Public Class IconAnimator
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                _Timer.Dispose()
                 If Not _TrayIcon Is Nothing Then
                     _TrayIcon.Icon = Nothing
                     _TrayIcon.Dispose()

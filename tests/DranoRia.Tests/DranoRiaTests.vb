@@ -44,6 +44,7 @@ Public Class DranoRiaTests
     <Fact>
     Public Sub CompactsWritesTheSizeAndEnds()
         File.WriteAllBytes(_Install.FilePath("standard.sdfc"), {0})
+        File.WriteAllBytes(_Install.FilePath("standard.sdfr"), {0})
         Assert.Equal(0, ExitCode(_Install.Start("DranoRia.exe", "", ShutdownStandIn())))
         AssertCompacted()
         Assert.Null(ShutdownLog(_Install))
