@@ -207,10 +207,10 @@ namespace DaltaRex
 							return;
 						}
 			
-						fsNewFile = new FileStream(strNewFilePath, System.IO.FileMode.Create, FileAccess.Write, System.IO.FileShare.None);
-			
 						bytSoftwareUpdate = new byte[FileInfoRec.i32FileSize];
 						bytSoftwareUpdate = Convert.FromBase64String(MSGetRequest.strRtrnFileData);
+			
+						fsNewFile = new FileStream(strNewFilePath, System.IO.FileMode.Create, FileAccess.Write, System.IO.FileShare.None);
 			
 						fsNewFile.Write(bytSoftwareUpdate, 0, Math.Min(FileInfoRec.i32FileSize, bytSoftwareUpdate.Length));
 						fsNewFile.Flush();
