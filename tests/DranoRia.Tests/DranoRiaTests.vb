@@ -80,12 +80,14 @@ Public Class DranoRiaTrayTests
     End Sub
 
     ''' <summary>
-    ''' The icon's window: the one child of the tray's first slot in trayer's panel.
+    ''' The icon's window: the one child of the tray's first slot in trayer's panel, once trayer
+    ''' has given it its size (it adds the window 1 pixel wide, and a click then misses the icon).
     ''' </summary>
     Private Shared Function IconWindow() As String
         Dim lines() As String = InstallCopy.WindowTitles().Split(ChrW(10))
         Dim panel As Integer = Array.FindIndex(lines, Function(line) line.Contains("""panel"""))
         If panel < 0 OrElse panel + 4 >= lines.Length OrElse Not lines(panel + 3).Contains("1 child") Then Return Nothing
+        If Not lines(panel + 4).Contains(" 24x24+") Then Return Nothing
         Return lines(panel + 4).Trim().Split(" "c)(0)
     End Function
 
