@@ -159,10 +159,10 @@ namespace DevExpress.XtraScheduler {
 		#endregion
 		protected override void OnRemoveComplete(int index, object value) {
 			base.OnRemoveComplete(index, value);
-			CustomFieldMappingBase newMapping = value as CustomFieldMappingBase;
+			CustomFieldMappingBase removedMapping = value as CustomFieldMappingBase;
 			// Unsubscribing keeps a removed mapping from still reporting changes to this
 			// collection.
-			newMapping.Changed -= new EventHandler(OnMappingChanged);
+			removedMapping.Changed -= new EventHandler(OnMappingChanged);
 		}
 		#region OnClear
 		protected override void OnClear() {

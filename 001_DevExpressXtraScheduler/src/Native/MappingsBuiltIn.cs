@@ -36,8 +36,7 @@ namespace DevExpress.XtraScheduler.Native {
 		protected override void SetValueCore(PersistentObject obj, object val) {
 			// The column holds an OLE colour integer, laid out low byte red. For example, 255
 			// gives pure red. DBNull gives Color.Empty instead.
-			int colorValue = val is DBNull ? 0 : Convert.ToInt32(val);
-			((Resource)obj).Color = val is DBNull ? Color.Empty : ColorTranslator.FromOle(colorValue);
+			((Resource)obj).Color = val is DBNull ? Color.Empty : ColorTranslator.FromOle(Convert.ToInt32(val));
 		}
 	}
 	#endregion
