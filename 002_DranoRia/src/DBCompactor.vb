@@ -7,10 +7,10 @@ Imports System.Text
 ''' under the original name.
 ''' </summary>
 Public Class DBCompactor
-    Private _CDD As CompactDoneDelegate
+    Private _CompactDone As CompactDoneDelegate
 
-    Public Sub New(ByVal cdd As CompactDoneDelegate)
-        _CDD = cdd
+    Public Sub New(ByVal compactDone As CompactDoneDelegate)
+        _CompactDone = compactDone
     End Sub
 
     Public Shared Function DatabasePath() As String
@@ -50,24 +50,24 @@ Public Class DBCompactor
         Dim oEngine As New SqlCeEngine(ConnectionString)
         Try
             'Create sdfc file
-            Dim Fe As String = DatabasePath()
-            Dim Fs As String = CompactDatabasePath()
-            Dim Fr As String = RenameDatabasePath()
+            Dim databaseFile As String = DatabasePath()
+            Dim compactFile As String = CompactDatabasePath()
+            Dim renamedFile As String = RenameDatabasePath()
             ' A leftover copy from an earlier run is removed first, because Compact must create
             ' its destination file new.
-            If File.Exists(Fs) Then File.Delete(Fs)
+            If File.Exists(compactFile) Then File.Delete(compactFile)
             If File.Exists(DatabasePath()) Then
                 oEngine.Compact(CompactConnectionString)
                 'Rename the Files; a renamed copy left by an earlier run is the old database
-                If File.Exists(Fr) Then File.Delete(Fr)
-                File.Move(Fe, Fr)
-                File.Move(Fs, Fe)
+                If File.Exists(renamedFile) Then File.Delete(renamedFile)
+                File.Move(databaseFile, renamedFile)
+                File.Move(compactFile, databaseFile)
 
                 'Delete the original file
-                File.Delete(Fr)
+                File.Delete(renamedFile)
             End If
             ' Runs even when no database file exists, but not when any step above throws.
-            _CDD.Invoke()
+            _CompactDone.Invoke()
         Finally
             If Not oEngine Is Nothing Then oEngine.Dispose()
         End Try

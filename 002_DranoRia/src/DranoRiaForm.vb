@@ -11,7 +11,7 @@ Public Class DranoRiaForm
     ''' CompactDone only sets a flag. CheckDoneTimer_Tick does the closing work on the form's
     ''' thread, checking once a second.
     ''' </summary>
-    Private _DBC As New DBCompactor(AddressOf CompactDone)
+    Private _Compactor As New DBCompactor(AddressOf CompactDone)
     Private _CompactThread As System.Threading.Thread
     Private _IconAnimator As IconAnimator
     Private _ShutDownWhenComplete As Boolean = False
@@ -28,7 +28,7 @@ Public Class DranoRiaForm
         End If
     End Sub
 
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub DranoRiaForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         EndIcon()
 
     End Sub
@@ -41,7 +41,7 @@ Public Class DranoRiaForm
     Private Sub StartTimer_Tick(ByVal sender As Object, ByVal e As EventArgs)
         StartTimer.Stop()
         StartIcon()
-        _CompactThread = New Thread(AddressOf _DBC.CompactDatabase)
+        _CompactThread = New Thread(AddressOf _Compactor.CompactDatabase)
         _CompactThread.Start()
         CheckDoneTimer.Enabled = True
     End Sub
@@ -55,8 +55,6 @@ Public Class DranoRiaForm
     End Sub
 #End Region
 
-#Region " End Icon "
-#End Region
 #Region " Compact Done. "
     Public ReadOnly Property ShutDownWhenComplete() As Boolean
         Get
