@@ -12,7 +12,7 @@ Public Class clsUpdateServerFile
         End Get
 
         Set(ByVal Value As String)
-            SetValue("Settings", "ServerAddress", Value.ToString)
+            SetValue("Settings", "ServerAddress", Value)
         End Set
 
     End Property
@@ -20,10 +20,7 @@ Public Class clsUpdateServerFile
 #End Region
 
     Public Sub New()
-        Dim iRet As Integer
-
-        iRet = Read
-
+        Read()
     End Sub
 
 #Region "Public Methods"
@@ -53,7 +50,6 @@ Public Class clsUpdateServerFile
 
         Return 0
 
-        Exit Function
 exceptionerror:
         Return -1
 
@@ -78,8 +74,7 @@ exceptionerror:
                 Return strDefaultValue
             Else
                 strNodeValue = "//" & strSection & "//" & element
-                Dim value As String = GetNodeValue(xmlDoc, strNodeValue)
-                Return value
+                Return GetNodeValue(xmlDoc, strNodeValue)
             End If
         Catch ex As Exception
             Return strDefaultValue
@@ -93,15 +88,14 @@ exceptionerror:
 
             node = xmlDoc.SelectSingleNode("//" & section)
 
-            Dim element1 As XmlNode = xmlDoc.SelectSingleNode("//" & section & "//" & element)
+            Dim elementNode As XmlNode = xmlDoc.SelectSingleNode("//" & section & "//" & element)
 
-            If Not element1 Is Nothing Then
+            If Not elementNode Is Nothing Then
                 SetNodeValue(xmlDoc, "//" & section & "//" & element, strValue)
             Else
                 AddNodeAndText(xmlDoc, node, element, strValue)
             End If
         Catch ex As Exception
-            Dim strError As String = ex.Message
         End Try
 
     End Function
@@ -114,12 +108,9 @@ exceptionerror:
         n = doc.SelectSingleNode(node)
         If n Is Nothing Then
             Return strResult
-            Exit Function
         End If
         s = n.InnerText
-        strResult = s
-        Return strResult
-        Exit Function
+        Return s
 err:
         Return s
     End Function
@@ -149,7 +140,6 @@ err:
         n = doc.SelectSingleNode(node)
         If n Is Nothing Then Return False
         Return True
-        Exit Function
 err:
         Return False
 

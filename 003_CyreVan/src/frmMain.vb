@@ -7,7 +7,7 @@ Public Class frmMain
     Dim blnActivated As Boolean
     Dim blnAppStarted As Boolean
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
         blnAppStarted = False
         blnActivated = False
@@ -62,16 +62,16 @@ Public Class frmMain
     End Sub
 
     Private Function ReadPublicKey() As String
-        Dim mobjEncryption As New DaltaRex.clsEncryption
+        Dim objEncryption As New DaltaRex.clsEncryption
 
-        Dim moReader As New System.IO.StreamReader(Application.StartupPath() & "\pk.smd")
+        Dim oReader As New System.IO.StreamReader(Application.StartupPath() & "\pk.smd")
 
         Dim strData As String
         Try
-            strData = mobjEncryption.DecryptData(moReader.ReadToEnd())
+            strData = objEncryption.DecryptData(oReader.ReadToEnd())
         Finally
-            moReader.Close()
-            moReader.Dispose()
+            oReader.Close()
+            oReader.Dispose()
         End Try
         Return strData
     End Function
@@ -128,8 +128,6 @@ Public Class frmMain
         Next
 
         Return True
-
-        Exit Function
 
 ErrorHandlerErr:
 
