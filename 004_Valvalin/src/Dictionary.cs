@@ -51,12 +51,10 @@ namespace Valvalin
                 {
                     // A match with no '=' throws IndexOutOfRangeException; anything after a second
                     // '=' is lost.
-                    string[] test = m.Value.Split('=');
-                    string col = test[0];
-                    string data = test[1];
-                    string col2 = col.Replace('(', ' ').Trim();
-                    string data2 = data.Replace(')', ' ').Trim();
-                    AddDictionaryItem(col2, data2);
+                    string[] parts = m.Value.Split('=');
+                    string col = parts[0];
+                    string data = parts[1];
+                    AddDictionaryItem(col.Replace('(', ' ').Trim(), data.Replace(')', ' ').Trim());
                 }
             }
         }
@@ -77,7 +75,7 @@ namespace Valvalin
             if (FindDictionaryItem(keyValue))
                 s = dataDictionary[keyValue].ToString();
             else
-                return s = "";
+                return "";
             return s;
         }
 

@@ -56,8 +56,8 @@ namespace Valvalin
 		public void ParseAddressBook(string aBookPath)
 		{
 			string fileContents = GetAddressBookContent(aBookPath);
-			MABFormat fff = new MABFormat(fileContents);
-			parser.ParseMorkFormatContents(fff.AddressBookFormattedContents);
+			MABFormat formatted = new MABFormat(fileContents);
+			parser.ParseMorkFormatContents(formatted.AddressBookFormattedContents);
 			db = parser.ThunderBirdDB;
 			BuildContacts(db);
 		}

@@ -1,7 +1,7 @@
 namespace Valvalin.Eudora
 {
 	/// <summary>
-	/// Structure that holds Content Disposition Header information
+	/// One mailbox line of descmap.pce: its name, type, file and flag
 	/// </summary>
 	public struct Data
 	{

@@ -6,7 +6,7 @@ namespace ManagedOffice
     /// <summary>
     /// Console test driver for the Outlook wrappers; creates and deletes a test message.
     /// </summary>
-    class Class1
+    class OutlookTestDriver
     {
         static void Main(string[] args)
         {
