@@ -27,8 +27,8 @@ Public Class StartForm
         Dim fPath As String = Path.Combine(Application.StartupPath, "data.vnm")
         ' False means overwrite rather than append. Appending would leave several numbers in the
         ' file, and the later Integer conversion would fail.
-        Using v_StreamWriter As New StreamWriter(fPath, False)
-            v_StreamWriter.Write(CurrentVersion.ToString.Trim)
+        Using writer As New StreamWriter(fPath, False)
+            writer.Write(CurrentVersion.ToString.Trim)
         End Using
     End Sub
 
