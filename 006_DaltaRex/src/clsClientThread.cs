@@ -106,8 +106,7 @@ namespace DaltaRex
                 IPAddress address = Array.Find(addr, a => a.AddressFamily == AddressFamily.InterNetwork);
 
 
-                int int_tmp_ServerPort = mintServerPort;
-                    IPEndPoint remoteEndPoint = new IPEndPoint(address, int_tmp_ServerPort);
+                    IPEndPoint remoteEndPoint = new IPEndPoint(address, mintServerPort);
                     lngRtrnCode = Connect(remoteEndPoint);
                     if (lngRtrnCode != 0)
                     {
@@ -129,7 +128,7 @@ namespace DaltaRex
             if (lngRtrnCode != 0)
             {
                 mSocket.Close();
-                if (lngRtrnCode == 10000)           //  Data Timeout
+                if (lngRtrnCode == (int)clsError.Code.Timeout)
                 {
                     mstrErrorString = "Data Timeout Write";
                 }
@@ -146,7 +145,7 @@ namespace DaltaRex
             if (lngRtrnCode != 0)
             {
                 mSocket.Close();
-                if (lngRtrnCode == 10000)           //  Data Timeout
+                if (lngRtrnCode == (int)clsError.Code.Timeout)
                 {
                     mstrErrorString = "Data Timeout";
                 }
@@ -192,7 +191,7 @@ namespace DaltaRex
             if (lngRtrnCode != 0)
             {
                 mSocket.Close();
-                if (lngRtrnCode == 10000)           //  Data Timeout
+                if (lngRtrnCode == (int)clsError.Code.Timeout)
                 {
                     mstrErrorString = "Data Timeout Write";
                 }
@@ -205,7 +204,7 @@ namespace DaltaRex
             if (lngRtrnCode != 0)
             {
                 mSocket.Close();
-                if (lngRtrnCode == 10000)           //  Data Timeout
+                if (lngRtrnCode == (int)clsError.Code.Timeout)
                 {
                     mstrErrorString = "Data Timeout";
                 }
@@ -245,7 +244,7 @@ namespace DaltaRex
 				if (mintDataLengthRecv < mintExpectedDataLength)
 				{
 
-					lngRtrnCode = 10000;  //Data Timeout
+					lngRtrnCode = (int)clsError.Code.Timeout;
 					return null;
 				}
 
@@ -268,7 +267,7 @@ namespace DaltaRex
 				if (mintDataLengthRecv < mintExpectedDataLength)
 				{
 
-					lngRtrnCode = 10000;  //Data Timeout
+					lngRtrnCode = (int)clsError.Code.Timeout;
 					return null;
 				}
 
@@ -277,7 +276,7 @@ namespace DaltaRex
 			catch (Exception e)
 			{
                 System.Console.WriteLine(e.Message);
-                lngRtrnCode = 10004;
+                lngRtrnCode = (int)clsError.Code.CommunicationError;
 				return null;
 			}
 		}
@@ -289,7 +288,6 @@ namespace DaltaRex
             byte[] lengthBuffer;
             int dataLengthSize = bytDataBuf.Length;
 
-            lengthBuffer = new byte[Marshal.SizeOf(typeof(int))];
             lengthBuffer = BitConverter.GetBytes(dataLengthSize);
 
             if (pfnSendCallBack == null)
@@ -321,7 +319,7 @@ namespace DaltaRex
 
 			if (mintDataLengthSent < bytDataBuf.Length)
 			{
-				return 10000;  //Data Timeout
+				return (int)clsError.Code.Timeout;
 			}
 
 			return 0;
@@ -378,7 +376,7 @@ namespace DaltaRex
                 if (mintBytesPerSecond == 0 && mintDataLengthRecv == mintExpectedDataLength)
                 {
                     mcDataTimer.Stop();
-                    decimal decDuration = ((decimal)(double)mcDataTimer.Duration) / 1000m;
+                    decimal decDuration = ((decimal)mcDataTimer.Duration) / 1000m;
 
                     if (mintDataLengthRecv > 20000)
                     {

@@ -127,8 +127,8 @@ namespace DaltaRex
                 if (strXML.Length == 0)
                 {
                     mstrErrorString = "Request String is empty";
-                    mintErrorCode = 10011;
-                    return 10011;
+                    mintErrorCode = (int)clsError.Code.RequestIsEmpty;
+                    return mintErrorCode;
                 }
 
 
@@ -160,23 +160,23 @@ namespace DaltaRex
                         {
                             clsMSRequestClientSoftwareUpdate cMSRequestClientSoftwareUpdate = new clsMSRequestClientSoftwareUpdate();
                             cMSRequestClientSoftwareUpdate.Unpackage(strXML);
-                            this.cReqSecondary = (clsRequestSecondaryBase)cMSRequestClientSoftwareUpdate;
+                            this.cReqSecondary = cMSRequestClientSoftwareUpdate;
                             break;
                         }
                     case (int)clsMSRequest.ReqMailServer.GetClientSoftwareUpdate:
                         {
                             clsMSRequestGetClientSoftwareUpdate cMSRequestGetClientSoftwareUpdate = new clsMSRequestGetClientSoftwareUpdate();
                             cMSRequestGetClientSoftwareUpdate.Unpackage(strXML);
-                            this.cReqSecondary = (clsRequestSecondaryBase)cMSRequestGetClientSoftwareUpdate;
+                            this.cReqSecondary = cMSRequestGetClientSoftwareUpdate;
                             break;
                         }
                 }
             }
             catch (Exception oError)
             {
-                mstrErrorString = oError.Message.ToString();
+                mstrErrorString = oError.Message;
                 mstrErrorStack = oError.StackTrace;
-                return 10005;
+                return (int)clsError.Code.XMLUnpackageError;
             }
             return 0;
 

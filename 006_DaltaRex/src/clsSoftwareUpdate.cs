@@ -18,7 +18,7 @@ namespace DaltaRex
 		public bool   mblnStatusChanged;
 		
 		private System.Threading.Thread mThread;
-		private string mstrSoftwareUpateDir;
+		private string mstrSoftwareUpdateDir;
 
 		public clsSoftwareUpdate(clsSettings cSettings)
 		{
@@ -29,19 +29,19 @@ namespace DaltaRex
 			mblnSoftwareUpdated = false;
 		}
 
-		public int CheckForUpdate(string strSoftwareUpateDir)
+		public int CheckForUpdate(string strSoftwareUpdateDir)
 		{
 			mdtmDateStarted = DateTime.Now;
 			mstrCurrentActivity = "Starting";
 			mblnStatusChanged = true;
 
-			if(strSoftwareUpateDir.Substring(strSoftwareUpateDir.Length - 1, 1) != "\\") //Add the final "\", if needed
+			if(strSoftwareUpdateDir.Substring(strSoftwareUpdateDir.Length - 1, 1) != "\\") //Add the final "\", if needed
 			{
-				mstrSoftwareUpateDir = strSoftwareUpateDir + "\\";
+				mstrSoftwareUpdateDir = strSoftwareUpdateDir + "\\";
 			}
 			else
 			{
-				mstrSoftwareUpateDir = strSoftwareUpateDir;
+				mstrSoftwareUpdateDir = strSoftwareUpdateDir;
 			}
 
 			mThread = new System.Threading.Thread(new System.Threading.ThreadStart(ThreadProc));
@@ -71,8 +71,6 @@ namespace DaltaRex
 			FileStream fsNewFile;
 			byte[] bytSoftwareUpdate;
 			clsFileInfoRec MatchingFileInfoRec;
-			clsMSRequestFileInfoRec MSFileInfo;
-			clsFileInfoRec File;
 			string strNewFilePath;
 		
 			//Settings check
@@ -103,7 +101,7 @@ namespace DaltaRex
 				return;
 			}
 
-			strConfigFileName = mstrSoftwareUpateDir + "Update.cfg";
+			strConfigFileName = mstrSoftwareUpdateDir + "Update.cfg";
 			Config = new clsSoftwareUpdateConfigFile(strConfigFileName);
 			ConfigNew = new clsSoftwareUpdateConfigFile(strConfigFileName);
 
@@ -138,27 +136,25 @@ namespace DaltaRex
 				ConfigNew.Clear();
 			
 				//Make the update directory if needed
-				if(!Directory.Exists(mstrSoftwareUpateDir))
+				if(!Directory.Exists(mstrSoftwareUpdateDir))
 				{
-					Directory.CreateDirectory(mstrSoftwareUpateDir);
+					Directory.CreateDirectory(mstrSoftwareUpdateDir);
 				}
 
 				//Download all newer files--or new files
-				foreach(clsMSRequestFileInfoRec MSFileInfo1 in MSRequest.FileInfoDetailRecs)
+				foreach(clsMSRequestFileInfoRec MSFileInfo in MSRequest.FileInfoDetailRecs)
 				{
-					MSFileInfo = MSFileInfo1;
 					blnNewerVersion = false;
 					MatchingFileInfoRec = null;
 
 					//Search to see if we have this file in our current list
 					blnExists = false;
-					foreach(clsFileInfoRec File1 in Config.FileRecs)
+					foreach(clsFileInfoRec FileRec in Config.FileRecs)
 					{
-						File = File1;
-						if(MSFileInfo.strFileName.Trim().ToUpper() == File.strFileName.Trim().ToUpper())
+						if(MSFileInfo.strFileName.Trim().ToUpper() == FileRec.strFileName.Trim().ToUpper())
 						{
 							blnExists = true;
-							MatchingFileInfoRec = File;
+							MatchingFileInfoRec = FileRec;
 						}
 					}
 
@@ -207,7 +203,6 @@ namespace DaltaRex
 							return;
 						}
 			
-						bytSoftwareUpdate = new byte[FileInfoRec.i32FileSize];
 						bytSoftwareUpdate = Convert.FromBase64String(MSGetRequest.strRtrnFileData);
 			
 						fsNewFile = new FileStream(strNewFilePath, System.IO.FileMode.Create, FileAccess.Write, System.IO.FileShare.None);
@@ -217,9 +212,9 @@ namespace DaltaRex
 						fsNewFile.Close();
 
 						//Set the file times
-						System.IO.File.SetLastWriteTime(strNewFilePath, FileInfoRec.dtmFileDate);
-						System.IO.File.SetLastAccessTime(strNewFilePath, FileInfoRec.dtmFileDate);
-						System.IO.File.SetCreationTime(strNewFilePath, FileInfoRec.dtmFileDate);
+						File.SetLastWriteTime(strNewFilePath, FileInfoRec.dtmFileDate);
+						File.SetLastAccessTime(strNewFilePath, FileInfoRec.dtmFileDate);
+						File.SetCreationTime(strNewFilePath, FileInfoRec.dtmFileDate);
 
 						ConfigNew.AddFileInfoDetail(FileInfoRec);
 						i32NoFilesUpdated++;
@@ -242,7 +237,7 @@ namespace DaltaRex
 
 		private string GetUpdateFilePath(string strFileName)
 		{
-			string strBaseDir = Path.GetFullPath(mstrSoftwareUpateDir);
+			string strBaseDir = Path.GetFullPath(mstrSoftwareUpdateDir);
 			string strFullPath = Path.GetFullPath(Path.Combine(strBaseDir, strFileName));
 
 			if(!strFullPath.StartsWith(strBaseDir, StringComparison.OrdinalIgnoreCase) || (strFullPath.Length == strBaseDir.Length))

@@ -146,7 +146,7 @@ namespace DaltaRex
 				FileRec.Package(doc, docElem);
 			}
 
-			return doc.InnerXml;;
+			return doc.InnerXml;
 		}
 
 		private int Unpackage(string strXML)
