@@ -29,10 +29,11 @@ Public Class PrivateDisplay
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' A program that has already ended (openbox can) is passed over, so the others still end.
         For Each p As Process In _Programs
-            p.Kill()
+            If Not p.HasExited Then p.Kill()
         Next
-        _Xvfb.Kill()
+        If Not _Xvfb.HasExited Then _Xvfb.Kill()
         Environment.SetEnvironmentVariable("DISPLAY", _Earlier)
     End Sub
 End Class
