@@ -416,12 +416,8 @@ namespace Valvalin
             MatchCollection cMatchList = cMatch.Matches(cellsList);
             foreach (System.Text.RegularExpressions.Match cell in cMatchList)
             {
-                Expressions cellExp = new Expressions();
-                Regex cellTextMatch = new Regex(cellExp.CellTextExpression);
-                GroupCollection groups = cell.Groups;
-
-                Expressions cellO = new Expressions();
-                Regex cellOIDMatch = new Regex(cellO.CellOIDExpression);
+                Regex cellTextMatch = new Regex(e.CellTextExpression);
+                Regex cellOIDMatch = new Regex(e.CellOIDExpression);
                 // Each cell is tried against both forms: "(^col^atomId)" refers to a value by atom
                 // ID, "(^col=text)" holds the text inline.
                 MatchCollection oidMatch = cellOIDMatch.Matches(cell.Value);
@@ -451,10 +447,10 @@ namespace Valvalin
                     // text; unknown keys and empty values are dropped without any error.
                     if (col.Trim().Length > 0 && atom.Trim().Length > 0)
                     {
-                        Cell tempNew = new Cell();
-                        tempNew.Column = col.Trim();
-                        tempNew.Atom = atom.Trim();
-                        r.AddCell(tempNew);
+                        Cell newCell = new Cell();
+                        newCell.Column = col.Trim();
+                        newCell.Atom = atom.Trim();
+                        r.AddCell(newCell);
                     }
                 }
                 foreach (Match c in textMatch)
@@ -471,10 +467,10 @@ namespace Valvalin
                     // dropped in the same way as an unknown atom.
                     if (col.Trim().Length > 0 && atomic.Trim().Length > 0)
                     {
-                        Cell tempNew = new Cell();
-                        tempNew.Column = col.Trim();
-                        tempNew.Atom = atomic.Trim();
-                        r.AddCell(tempNew);
+                        Cell newCell = new Cell();
+                        newCell.Column = col.Trim();
+                        newCell.Atom = atomic.Trim();
+                        r.AddCell(newCell);
                     }
                 }
             }

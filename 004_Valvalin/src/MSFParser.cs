@@ -308,17 +308,13 @@ namespace Valvalin
             Expressions e = new Expressions();
             Regex cMatch = new Regex(e.CellExpression);
             MatchCollection cMatchList = cMatch.Matches(cellsList);
-            foreach (System.Text.RegularExpressions.Match c1 in cMatchList)
+            foreach (System.Text.RegularExpressions.Match cell in cMatchList)
             {
-                Expressions cellExp = new Expressions();
-                Regex cellTextMatch = new Regex(cellExp.CellTextExpression);
-                GroupCollection groups = c1.Groups;
+                Regex cellTextMatch = new Regex(e.CellTextExpression);
+                Regex cellOIDMatch = new Regex(e.CellOIDExpression);
+                MatchCollection oidMatch = cellOIDMatch.Matches(cell.Value);
 
-                Expressions cellO = new Expressions();
-                Regex cellOIDMatch = new Regex(cellO.CellOIDExpression);
-                MatchCollection oidMatch = cellOIDMatch.Matches(c1.Value);
-
-                MatchCollection textMatch = cellTextMatch.Matches(c1.Value);
+                MatchCollection textMatch = cellTextMatch.Matches(cell.Value);
                 foreach (Match c in oidMatch)
                 {
                     GroupCollection gc = c.Groups;
@@ -343,10 +339,10 @@ namespace Valvalin
                             ce.Atom = atom.Trim();
                         else
                         {
-                            Cell tempNew = new Cell();
-                            tempNew.Column = col.Trim();
-                            tempNew.Atom = atom.Trim();
-                            r.AddCell(tempNew);
+                            Cell newCell = new Cell();
+                            newCell.Column = col.Trim();
+                            newCell.Atom = atom.Trim();
+                            r.AddCell(newCell);
                         }
                     }
                 }
@@ -370,10 +366,10 @@ namespace Valvalin
                             ce.Atom = atomic.Trim();
                         else
                         {
-                            Cell tempNew = new Cell();
-                            tempNew.Column = col.Trim();
-                            tempNew.Atom = atomic.Trim();
-                            r.AddCell(tempNew);
+                            Cell newCell = new Cell();
+                            newCell.Column = col.Trim();
+                            newCell.Atom = atomic.Trim();
+                            r.AddCell(newCell);
                         }
                     }
                 }

@@ -78,14 +78,10 @@ namespace OESTORE
     /// </summary>
     public class OEMessageClass : OEMessage
     {
-        private readonly string source = string.Empty;
-        private readonly MimeMessage message = new MimeMessage();
+        private readonly string source;
+        private readonly MimeMessage message;
         private int prop = -1;
         private int attachment;
-
-        public OEMessageClass()
-        {
-        }
 
         internal OEMessageClass(string file)
         {

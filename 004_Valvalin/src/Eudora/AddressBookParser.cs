@@ -117,12 +117,9 @@ namespace Valvalin.Eudora
                             // name or typo leaves fld null and throws.
                             FieldInfo fld = con.GetType().GetField(mappedField);
                             if (mdata.Length < 3)
-                                fld.SetValue(con, mdata[1].ToString());
+                                fld.SetValue(con, mdata[1]);
                             else
-                            {
-                                string tempVal = m.Value.Substring(m.Value.IndexOf(':') + 1);
-                                fld.SetValue(con, tempVal);
-                            }
+                                fld.SetValue(con, m.Value.Substring(m.Value.IndexOf(':') + 1));
                         }
                     }
                 }

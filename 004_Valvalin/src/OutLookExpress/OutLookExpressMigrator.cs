@@ -63,7 +63,6 @@ namespace Valvalin.OutLookExpress
             if (folder == null)
                 throw new ImportException("Message folder reference is null.");
 
-            oeMessage = new OESTORE.OEMessageClass();
             oeMessage = folder.GetFirstMessage();
             while (oeMessage != null)
             {
@@ -156,8 +155,7 @@ namespace Valvalin.OutLookExpress
         {
             contactsListener = listener;
             int idx = 1;
-            NKTWABLib.NKTWAB theWAB = null;
-            theWAB = new NKTWABLib.NKTWABClass();
+            NKTWABLib.NKTWAB theWAB = new NKTWABLib.NKTWABClass();
             NKTWABLib.Folder theFolder = theWAB.RootFolder;
             NKTWABLib.Folders theSubFolders = theFolder.Folders;
             NKTWABLib.Folder pabStorage = theSubFolders[1];
