@@ -153,32 +153,32 @@ namespace DaltaRex
         //--------------------------------------------------------------------
         {
             string strRetVal = "";
-            float sRetVal = 0;
+            float fltRetVal = 0;
             try
             {
                 XmlNode nodFound = node.SelectSingleNode(nodename);
                 if (nodFound == null) { return 0; }
                 strRetVal = nodFound.InnerText;
-                sRetVal = float.Parse(strRetVal, System.Globalization.CultureInfo.InvariantCulture);
+                fltRetVal = float.Parse(strRetVal, System.Globalization.CultureInfo.InvariantCulture);
             }
             catch (Exception) { }
-            return sRetVal;
+            return fltRetVal;
         }
         //--------------------------------------------------------------------
         public static decimal GetNodeValueAsDecimal(XmlNode node, string nodename)
         //--------------------------------------------------------------------
         {
             string strRetVal = "";
-            decimal dblRetVal = 0;
+            decimal decRetVal = 0;
             try
             {
                 XmlNode nodFound = node.SelectSingleNode(nodename);
                 if (nodFound == null) { return 0; }
                 strRetVal = nodFound.InnerText;
-                dblRetVal = decimal.Parse(strRetVal, System.Globalization.CultureInfo.InvariantCulture);
+                decRetVal = decimal.Parse(strRetVal, System.Globalization.CultureInfo.InvariantCulture);
             }
             catch (Exception) { }
-            return dblRetVal;
+            return decRetVal;
         }
         //--------------------------------------------------------------------
         public static DateTime GetNodeValueAsDateTime(XmlNode node, string nodename)

@@ -11,7 +11,6 @@ namespace DaltaRex
 	/// </summary>
 	internal class clsSoftwareUpdateConfigFile
 	{	
-		private clsCommon Common = new clsCommon();
 
 		public string             mstrFileName;
 		public string             mstrErrorString;
