@@ -11,7 +11,7 @@ namespace Valvalin.Eudora
     public class EudoraFoldersEnumerator : IFoldersEnumerator
     {
         #region IFoldersEnumerator Members
-        private string dLoc;
+        private string dataLocation;
         EFolder efolder = null;
         Data info;
         EudoraFolders eFolders = null;
@@ -22,7 +22,7 @@ namespace Valvalin.Eudora
         public void SetCollection(EudoraFolders flds)
         {
             this.eFolders = flds;
-            dLoc = flds.GetDataLocation();
+            dataLocation = flds.GetDataLocation();
         }
         
         
@@ -44,13 +44,13 @@ namespace Valvalin.Eudora
                 {
                     EudoraMbox mbox = new EudoraMbox();
                     mbox.SetInfo(info);
-                    mbox.SetEmbedLocation(dLoc);
+                    mbox.SetEmbedLocation(dataLocation);
                     return mbox;
                 }
                 EudoraFolder folder = new EudoraFolder();
                 folder.OnNewMessage += new FolderEvents_Handler.FolderEvents_OnNewMessageHandler(folder_OnNewMessage);
             
-                folder.SetEmbedLocation(dLoc);
+                folder.SetEmbedLocation(dataLocation);
                 folder.SetFolder(efolder);
 
                 // A folder with no items still gets a default Data value, so SetItem always gets
@@ -172,7 +172,7 @@ namespace Valvalin.Eudora
 
         public string GetEmbeddedLocation()
         {
-            return dLoc;
+            return dataLocation;
         }
         #endregion
 
