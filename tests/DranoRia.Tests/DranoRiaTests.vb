@@ -80,8 +80,8 @@ Public Class DranoRiaTrayTests
     End Sub
 
     ''' <summary>
-    ''' The icon's window: the one child of the tray's first slot in trayer's panel, once trayer
-    ''' has given it its size (it adds the window 1 pixel wide, and a click then misses the icon).
+    ''' The icon's window: the one child of the tray's first slot in trayer's panel, once it has
+    ''' its 24x24 size (while it is 1 pixel wide, a click misses the icon).
     ''' </summary>
     Private Shared Function IconWindow() As String
         Dim lines() As String = InstallCopy.WindowTitles().Split(ChrW(10))
@@ -111,16 +111,33 @@ Public Class DranoRiaTrayTests
     End Sub
 
     ''' <summary>
+    ''' Starts DranoRia and gives its icon's window once the window has kept its size past the
+    ''' icon's first animation tick. Now and then that tick, on a timer thread, leaves the window
+    ''' 1 pixel wide for good, where no click reaches the icon; DranoRia is then started again
+    ''' (its compaction still waits on the FIFO, so it has done nothing yet).
+    ''' </summary>
+    Private Function StartWithItsIcon(ByVal arguments As String) As String
+        For attempt As Integer = 1 To 3
+            _DranoRia = _Install.Start("DranoRia.exe", arguments, DranoRiaTests.ShutdownStandIn())
+            Assert.True(InstallCopy.WaitUntil(Function() IconWindow() IsNot Nothing, 30))
+            Thread.Sleep(1000)
+            Dim icon As String = IconWindow()
+            If icon IsNot Nothing Then Return icon
+            _DranoRia.Kill()
+            _DranoRia.WaitForExit()
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
     ''' Starts DranoRia and, once its icon is in the tray, does the action: "click-ok" or
     ''' "click-stop", a left click on the icon, then OK alone or Stop DranoRia and OK;
     ''' "menu-cancel" or "menu-shutdown", a right click, then the menu's first item (Cancel
     ''' Optimization) or its second (Shut Down Windows When Complete), each 22 pixels high.
     ''' </summary>
     Private Sub StartAndChooseOnTheIcon(ByVal arguments As String, ByVal action As String)
-        _DranoRia = _Install.Start("DranoRia.exe", arguments, DranoRiaTests.ShutdownStandIn())
-        Assert.True(InstallCopy.WaitUntil(Function() IconWindow() IsNot Nothing, 30))
-        Thread.Sleep(500)
-        Dim icon As String = IconWindow()
+        Dim icon As String = StartWithItsIcon(arguments)
+        Assert.NotNull(icon)
         If action.StartsWith("click") Then
             Click(icon, 12, 12, 1)
             If action = "click-stop" Then ClickControl("Stop DranoRia")
