@@ -11,7 +11,6 @@ namespace DaltaRex
 	/// </summary>
 	internal class clsSoftwareUpdateConfigFile
 	{	
-
 		public string             mstrFileName;
 		public string             mstrErrorString;
 		private DateTime               mdtmLastUpdate; //This is tied to our data also
